@@ -1,0 +1,24 @@
+Imports System.Runtime.InteropServices
+Imports System.Text
+Public Class IniTool
+    ' 写INI???据
+    Private Declare Function WritePrivateProfileStringA Lib "kernel32" (ByVal AppName As String, _
+     ByVal KeyName As String, ByVal keydefault As String, ByVal FilePath As String) As Long
+    ' ?取INI???据
+    Private Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As StringBuilder, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
+
+    ' 写INI???据
+    Public Shared Sub WriteString(ByVal Section As String, ByVal Key As String, ByVal Value As String, ByVal path As String)
+        ' Both calls use the ANSI entry points, so section, key and value text pass through the
+        ' system code page.
+        WritePrivateProfileStringA(Section, Key, Value, path)
+    End Sub
+    ' ??取INI???据
+    Public Shared Function GetString(ByVal Section As String, ByVal Key As String, ByVal path As String) As String
+        Dim StrTemp As New System.Text.StringBuilder(1024), lens As Integer
+        ' A missing key, section or file yields an empty string. The buffer holds 1024 characters,
+        ' so longer values come back cut short.
+        lens = GetPrivateProfileString(Section, Key, "", StrTemp, 1024, path)
+        Return StrTemp.ToString
+    End Function
+End Class
