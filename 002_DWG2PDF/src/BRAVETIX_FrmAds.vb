@@ -415,6 +415,11 @@ Public Class BRAVETIX_FrmAds
         End If
     End Sub
 
+    ' Where the drag began: the cursor's distance from the window's corner, kept by MouseMove.
+    Private Sub Form1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        offset = New Point(Control.MousePosition.X - Me.Left, Control.MousePosition.Y - Me.Top)
+    End Sub
+
 
     Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
         Dim f3 = New Form3

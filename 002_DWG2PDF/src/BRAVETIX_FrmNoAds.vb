@@ -405,6 +405,11 @@ Public Class BRAVETIX_FrmNoAds
         Me.Location = New Point(p.X - offset.X, p.Y - offset.Y)
     End Sub
 
+    ' Where the drag began: the cursor's distance from the window's corner, kept by MouseMove.
+    Private Sub Form1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        offset = New Point(MousePosition.X - Me.Left, MousePosition.Y - Me.Top)
+    End Sub
+
 #End Region
 
     Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click

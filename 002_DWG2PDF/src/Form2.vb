@@ -32,6 +32,11 @@ Public Class Form2
         Me.Location = New Point(MP.X - Me.Offset.X, MP.Y - Me.Offset.Y)
     End Sub
 
+    ' Where the drag began: the cursor's distance from the window's corner, kept by MouseMove.
+    Private Sub Form2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        Me.Offset = New Point(Control.MousePosition.X - Me.Left, Control.MousePosition.Y - Me.Top)
+    End Sub
+
     Private Sub btnOpenPdfDir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenPdfDir.Click
         ' Process.Start with a folder path opens that folder in the shell.
         System.Diagnostics.Process.Start(DWG2PDF.PrintOptionsData.AutoSaveDir.ToString)

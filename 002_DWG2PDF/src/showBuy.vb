@@ -2,7 +2,7 @@ Public Class showBuy
 
     Private Sub labBuy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles labBuy.Click
         ' The shell opens the URL in the default browser before the prompt closes.
-        System.Diagnostics.Process.Start("http://shop.example/Pay/Pay.aspx?pid=1")
+        System.Diagnostics.Process.Start("xdg-open", "http://shop.example/Pay/Pay.aspx?pid=1")
         Me.Close()
     End Sub
 

@@ -85,7 +85,7 @@ Public Class DWG2PDF_App
                 ' Going up from the assembly's folder puts the icon in its parent. For example,
                 ' C:\a\b\x.dll gives C:\a\b, then C:\a\, then C:\a\DWG2PDF.ico.
                 If strPath.Substring(strPath.Length - 1, 1) = "\" Then strPath = strPath.Substring(0, strPath.Length - 1)
-                strPath = strPath.Substring(0, strPath.LastIndexOf("\")) + "\"
+                strPath = strPath.Substring(0, strPath.LastIndexOf(System.IO.Path.DirectorySeparatorChar)) + System.IO.Path.DirectorySeparatorChar
                 ' The icon is set only for a newly added button.
                 tbrItem.SetBitmaps(strPath + "DWG2PDF.ico", strPath + "DWG2PDF.ico")
 

@@ -83,7 +83,8 @@ Public Class InstallerFunc
 
             Dim dll As String
             For Each key As String In acadkey
-                Version = Me.GetVersion(key)
+                ' Mono keeps registry key names in lower case ("r18.0"); upper case matches the list.
+                Version = Me.GetVersion(key.ToUpper())
                 If Version <> "" Then
 
                     Childkey = Registry.LocalMachine.OpenSubKey("Software\Autodesk\AutoCAD\" & key, False)
@@ -150,7 +151,7 @@ Public Class InstallerFunc
             acadkey = Parentkey.GetSubKeyNames
 
             For Each key As String In acadkey
-                Version = Me.GetVersion(key)
+                Version = Me.GetVersion(key.ToUpper())
                 If Version <> "" Then
 
                     Childkey = Registry.LocalMachine.OpenSubKey("Software\Autodesk\AutoCAD\" & key, False)
@@ -245,7 +246,7 @@ Public Class InstallerFunc
         aPrintDoc.Dispose()
 
         ' The page opens after every step, whatever each step returned.
-        Process.Start("http://www.product-site.example/install.aspx?pid=1")
+        Process.Start("xdg-open", "http://www.product-site.example/install.aspx?pid=1")
     End Sub
 
     Private Sub InstallerFunc_AfterUninstall(ByVal sender As Object, ByVal e As System.Configuration.Install.InstallEventArgs) Handles Me.AfterUninstall
@@ -261,7 +262,7 @@ Public Class InstallerFunc
         Next
         aPrintDoc.Dispose()
 
-        Process.Start("http://www.product-site.example/Uninstall.aspx?pid=1 ")
+        Process.Start("xdg-open", "http://www.product-site.example/Uninstall.aspx?pid=1 ")
     End Sub
 
     Private Sub SetPDFFactoryInfo()

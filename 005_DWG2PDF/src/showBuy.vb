@@ -5,7 +5,7 @@ Public Class showBuy
 
     Private Sub labBuy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles labBuy.Click
 
-        System.Diagnostics.Process.Start("http://www.shop.example/Pay/Pay.aspx?pid=1")
+        System.Diagnostics.Process.Start("xdg-open", "http://www.shop.example/Pay/Pay.aspx?pid=1")
         Me.Close()
     End Sub
 

@@ -96,7 +96,7 @@ Public Class DWG2PDF_App
                 End If
                 ' The icon sits one folder above the assembly. For example, C:\A\B\x.dll gives
                 ' C:\A\B, which becomes C:\A\, so the icon is C:\A\DWG2PDF.ico.
-                strFilePath = strFilePath.Substring(0, strFilePath.LastIndexOf("\")) & "\"
+                strFilePath = strFilePath.Substring(0, strFilePath.LastIndexOf(Path.DirectorySeparatorChar)) & Path.DirectorySeparatorChar
                 tlbBtnData.SetBitmaps(strFilePath & PICTURE_NAME, strFilePath & PICTURE_NAME)
             End If
         Catch ex As System.Exception

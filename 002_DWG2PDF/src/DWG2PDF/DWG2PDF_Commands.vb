@@ -645,7 +645,7 @@ Namespace DWG2PDF
             End If
             ' The ini file is looked for in the parent of the assembly's folder, not beside it. If
             ' it is missing, "" is returned.
-            exePath = exePath.Substring(0, exePath.LastIndexOf("\")) + "\DWG2PDF.ini"
+            exePath = exePath.Substring(0, exePath.LastIndexOf(IO.Path.DirectorySeparatorChar)) + IO.Path.DirectorySeparatorChar + "DWG2PDF.ini"
 
             If Not File.Exists(exePath) Then Return ""
 

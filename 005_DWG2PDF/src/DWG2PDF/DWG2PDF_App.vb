@@ -106,7 +106,7 @@ Public Class DWG2PDF_App
                 If PicPath.Substring(PicPath.Length - 1, 1) = "\" Then
                     PicPath = PicPath.Substring(0, PicPath.Length - 1)
                 End If
-                PicPath = PicPath.Substring(0, PicPath.LastIndexOf("\")) + "\"
+                PicPath = PicPath.Substring(0, PicPath.LastIndexOf(System.IO.Path.DirectorySeparatorChar)) + System.IO.Path.DirectorySeparatorChar
                 MyToolbar.SetBitmaps(PicPath + "DWG2PDF.ico", PicPath + "DWG2PDF.ico")
             End If
 

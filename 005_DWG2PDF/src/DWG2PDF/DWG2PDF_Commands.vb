@@ -595,7 +595,7 @@ Namespace DWG2PDF
             End If
             ' DWG2PDF.ini is read from the folder above the add-in's own folder. Without it, "" is
             ' returned.
-            strPath = strPath.Substring(0, strPath.LastIndexOf("\")) & "\DWG2PDF.ini" '取到上一层目录
+            strPath = strPath.Substring(0, strPath.LastIndexOf(Path.DirectorySeparatorChar)) & Path.DirectorySeparatorChar & "DWG2PDF.ini" '取到上一层目录
             If Not File.Exists(strPath) Then Return ""
             Dim LastZhi As String = "A4"
             Dim sr As StreamReader = New StreamReader(strPath)

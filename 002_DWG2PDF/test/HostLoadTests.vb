@@ -1,0 +1,47 @@
+' Jobs 1 and 2: the plug-in loaded into the CAD host stand-in the host's way, and its command typed there.
+Imports System.Threading
+Imports Autodesk.AutoCAD.ApplicationServices
+Imports Autodesk.AutoCAD.Interop.Common
+
+Public Class HostLoadTests
+    Private Shared ReadOnly PlugIn As String = GetType(Global.DWG2PDF.Commands).Assembly.Location
+
+    <Fact>
+    Public Sub LoadingTwiceAddsTheMenuAndTheToolbarOnce()
+        acad.Host.LoadPlugin(PlugIn)
+        acad.Host.LoadPlugin(PlugIn)
+
+        Dim app = Application.AcadApplication
+        Dim group = app.MenuGroups.Item("acad")
+        Dim menu = Assert.Single(group.Menus.Where(Function(m) m.Name = "PYC工具(&P)"))
+        Dim item = Assert.Single(menu)
+        Assert.Equal("DWG批转PDF工具(&T)", item.Label)
+        Assert.Equal(Chr(3) & Chr(3) & "_DWG2PDF ", item.Macro)
+        Assert.Single(app.MenuBar.Where(Function(m) m Is menu))
+        Assert.Same(menu, app.MenuBar.Item(app.MenuBar.Count - 2))
+        Dim bar = Assert.Single(group.Toolbars.Where(Function(t) t.Name = "PYC工具"))
+        Assert.True(bar.Visible)
+        Assert.Equal(AcToolbarDockStatus.acToolbarDockTop, bar.DockStatus)
+        Dim button = Assert.Single(bar)
+        Assert.Equal("DWG批转PDF工具", button.Name)
+        Assert.Equal(item.Macro, button.Macro)
+    End Sub
+
+    <Fact>
+    Public Sub Dwg2pdfTypedIntoTheHostEndsAtTheLicenceCheckWithoutADialog()
+        acad.Host.LoadPlugin(PlugIn)
+        Dim configs = Application.AcadApplication.ActiveDocument.PlotConfigurations
+        Dim before = configs.Count
+        Dim known As Boolean
+        ' The first run also checks for an update; BRAVETIXVersion.xml is missing beside the plug-in.
+        Dim run As New Thread(Sub() known = acad.Host.RunCommand(Chr(3) & Chr(3) & "_DWG2PDF "))
+        run.SetApartmentState(ApartmentState.STA)
+        run.IsBackground = True
+        run.Start()
+
+        Assert.True(run.Join(30000), "a dialog held the command")
+        Assert.True(known)
+        ' Past the licence, the dialog's InitForm would add the plot configuration "DWG2PDF".
+        Assert.Equal(before, configs.Count)
+    End Sub
+End Class
