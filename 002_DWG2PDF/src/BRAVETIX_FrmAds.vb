@@ -93,7 +93,7 @@ Public Class BRAVETIX_FrmAds
                 FolderBrowserDialog1.SelectedPath = txtAutoSaveDir.Text
             End If
             If FolderBrowserDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                txtAutoSaveDir.Text = FolderBrowserDialog1.SelectedPath & "\NewPDF"
+                txtAutoSaveDir.Text = FolderBrowserDialog1.SelectedPath & IO.Path.DirectorySeparatorChar & "NewPDF"
             End If
 
         Catch ex As Exception
@@ -460,33 +460,33 @@ Public Class BRAVETIX_FrmAds
     End Sub
     '点击后进入到官方微博
     Private Sub PictureBox5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox5.Click
-        System.Diagnostics.Process.Start(urlSina)
+        System.Diagnostics.Process.Start("xdg-open", urlSina)
     End Sub
     '点击后进入到官方腾讯微博
     Private Sub PictureBox6_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox6.Click
-        System.Diagnostics.Process.Start(urlQQ)
+        System.Diagnostics.Process.Start("xdg-open", urlQQ)
     End Sub
     '点击后进入到应用评论页面
     Private Sub LinkLabel1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel1.Click
         Dim strUrl As String = "http://www.vendor.example/does.aspx?mode=" & logname & "&key=" & pwd & "&returnurl="
         Dim urlAll As String = strUrl + jm.Encrypt("Application/AppStore.aspx?pid=" & pid & "#comment", "<ENCKEY>")
-        System.Diagnostics.Process.Start(urlAll)
+        System.Diagnostics.Process.Start("xdg-open", urlAll)
     End Sub
     '点击后进入到意见反馈地址
     Private Sub LinkLabel2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel2.Click
         Dim strUrl As String = "http://www.vendor.example/does.aspx?mode=" & logname & "&key=" & pwd & "&returnurl="
         Dim urlAll As String = strUrl + jm.Encrypt("Mail/FanKui.aspx", "<ENCKEY>")
-        System.Diagnostics.Process.Start(urlAll)
+        System.Diagnostics.Process.Start("xdg-open", urlAll)
     End Sub
     '点击后进入到建议页面
     Private Sub LinkLabel3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel3.Click
-        System.Diagnostics.Process.Start(urlJL)
+        System.Diagnostics.Process.Start("xdg-open", urlJL)
     End Sub
     '点击后进入到邀请页面
     Private Sub LinkLabel4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel4.Click
         Dim strUrl As String = "http://www.vendor.example/does.aspx?mode=" & logname & "&key=" & pwd & "&returnurl="
         Dim urlAll As String = strUrl + jm.Encrypt("Mail/Invite.aspx?pid=" & pid, "<ENCKEY>")
-        System.Diagnostics.Process.Start(urlAll)
+        System.Diagnostics.Process.Start("xdg-open", urlAll)
     End Sub
 
 
@@ -505,7 +505,7 @@ Public Class BRAVETIX_FrmAds
             Dim NowDir As DirectoryInfo = New DirectoryInfo(strPath)
             Dim MyPath As String = NowDir.Parent.FullName
 
-            System.Diagnostics.Process.Start(MyPath + APP_HELP)
+            System.Diagnostics.Process.Start("xdg-open", """" & MyPath + APP_HELP.Replace("\"c, IO.Path.DirectorySeparatorChar) & """")
 
         Catch ex As Exception
         End Try

@@ -451,29 +451,29 @@ Public Class BRAVETIX_FrmNoAds
 
     Private Sub LinkLabel1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel1.Click
         Dim link As String = "http://www.vendor.example/does.aspx?mode=" + logname + "&key=" + pwd + "&returnurl=" + jm.Encrypt("Application/AppStore.aspx?pid=" + pid + "#comment", "ENCRYPTION_KEY")
-        System.Diagnostics.Process.Start(link)
+        System.Diagnostics.Process.Start("xdg-open", link)
     End Sub
 
     Private Sub LinkLabel2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel2.Click
         Dim link As String = "http://www.vendor.example/does.aspx?mode=" + logname + "&key=" + pwd + "&returnurl=" + jm.Encrypt("Mail/FanKui.aspx", "ENCRYPTION_KEY")
-        System.Diagnostics.Process.Start(link)
+        System.Diagnostics.Process.Start("xdg-open", link)
     End Sub
 
     Private Sub LinkLabel3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel3.Click
-        System.Diagnostics.Process.Start(urlJL)
+        System.Diagnostics.Process.Start("xdg-open", urlJL)
     End Sub
 
     Private Sub LinkLabel4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel4.Click
         Dim link As String = "http://www.vendor.example/does.aspx?mode=" + logname + "&key=" + pwd + "&returnurl=" + jm.Encrypt("Mail/Invite.aspx?pid=" + pid, "ENCRYPTION_KEY")
-        System.Diagnostics.Process.Start(link)
+        System.Diagnostics.Process.Start("xdg-open", link)
     End Sub
 
     Private Sub PictureBox5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox5.Click
-        System.Diagnostics.Process.Start(urlSina)
+        System.Diagnostics.Process.Start("xdg-open", urlSina)
     End Sub
 
     Private Sub PictureBox6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PictureBox6.Click
-        System.Diagnostics.Process.Start(urlQQ)
+        System.Diagnostics.Process.Start("xdg-open", urlQQ)
     End Sub
 
     Private Sub LinkLabel6_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel6.MouseHover
@@ -489,7 +489,7 @@ Public Class BRAVETIX_FrmNoAds
             ' The help file is looked for in the parent of the program's folder. Any failure to
             ' open it is ignored.
             Dim PPpath As String = dir.Parent.FullName
-            System.Diagnostics.Process.Start(PPpath + APP_HELP)
+            System.Diagnostics.Process.Start("xdg-open", """" & PPpath + APP_HELP.Replace("\"c, IO.Path.DirectorySeparatorChar) & """")
 
         Catch ex As Exception
 

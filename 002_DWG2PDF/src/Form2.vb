@@ -39,6 +39,6 @@ Public Class Form2
 
     Private Sub btnOpenPdfDir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpenPdfDir.Click
         ' Process.Start with a folder path opens that folder in the shell.
-        System.Diagnostics.Process.Start(DWG2PDF.PrintOptionsData.AutoSaveDir.ToString)
+        System.Diagnostics.Process.Start("xdg-open", """" & DWG2PDF.PrintOptionsData.AutoSaveDir.ToString & """")
     End Sub
 End Class

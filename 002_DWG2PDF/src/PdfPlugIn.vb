@@ -1,7 +1,7 @@
 Imports Autodesk.AutoCAD.Runtime
 
-<Assembly: CommandClass(GetType(DWG2PDF.Commands))> 
-<Assembly: ExtensionApplication(GetType(DWG2PDF.DWG2PDF.DWG2PDF_App))>
+<Assembly: CommandClass(GetType(Global.DWG2PDF.Commands))> 
+<Assembly: ExtensionApplication(GetType(Global.DWG2PDF.DWG2PDF.DWG2PDF_App))>
 ''' <summary>
 ''' The load and unload hooks are empty. Commands come from the CommandClass attribute above.
 ''' </summary>

@@ -1,5 +1,4 @@
 ' Jobs 1 and 2: the plug-in loaded into the CAD host stand-in the host's way, and its command typed there.
-Imports System.Threading
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.Interop.Common
 
@@ -32,15 +31,13 @@ Public Class HostLoadTests
         acad.Host.LoadPlugin(PlugIn)
         Dim configs = Application.AcadApplication.ActiveDocument.PlotConfigurations
         Dim before = configs.Count
-        Dim known As Boolean
-        ' The first run also checks for an update; BRAVETIXVersion.xml is missing beside the plug-in.
-        Dim run As New Thread(Sub() known = acad.Host.RunCommand(Chr(3) & Chr(3) & "_DWG2PDF "))
-        run.SetApartmentState(ApartmentState.STA)
-        run.IsBackground = True
-        run.Start()
 
-        Assert.True(run.Join(30000), "a dialog held the command")
-        Assert.True(known)
+        ' The first run checks for an update first; no update server answers here.
+        Using shown As New Dialogs()
+            Assert.True(acad.Host.RunCommand(Chr(3) & Chr(3) & "_DWG2PDF "))
+            Assert.Empty(shown.Texts)
+            Assert.Empty(shown.Forms)
+        End Using
         ' Past the licence, the dialog's InitForm would add the plot configuration "DWG2PDF".
         Assert.Equal(before, configs.Count)
     End Sub

@@ -36,7 +36,7 @@ Namespace Global.Autodesk.AutoCAD.ApplicationServices
 
     ''' <summary>The open drawings; the last one opened is active. It starts with the empty Drawing1.dwg.</summary>
     Public Class DocumentCollection
-        Private ReadOnly docs As New List(Of Document) From {New Document("", "Drawing1.dwg", New Database)}
+        Private ReadOnly docs As New List(Of Document) From {New Document("", "Drawing1.dwg", Database.Read(Nothing))}
         Public ReadOnly Property MdiActiveDocument As Document
             Get
                 Return docs.LastOrDefault()

@@ -163,11 +163,11 @@ Namespace Global.Autodesk.AutoCAD.DatabaseServices
             Return CType(Layouts.Entries(name), Layout)
         End Function
 
-        ''' <summary>Reads a drawing in the stand-in's text format (see the README).</summary>
+        ''' <summary>Reads a drawing in the stand-in's text format (see the README); Nothing gives an empty drawing.</summary>
         Friend Shared Function Read(path As String) As Database
             Dim db As New Database
             Dim space = db.Blocks.Record(BlockTableRecord.ModelSpace)
-            Dim lines = IO.File.ReadAllLines(path)
+            Dim lines = If(path Is Nothing, {"AC1018"}, IO.File.ReadAllLines(path))
             For Each line In lines.Skip(1)
                 Dim words = line.Split(New Char() {" "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
                 If words.Length = 0 OrElse words(0).StartsWith("#") Then Continue For

@@ -3,6 +3,7 @@ Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Runtime
 Imports Autodesk.AutoCAD.DatabaseServices
+Imports OpenMode = Autodesk.AutoCAD.DatabaseServices.OpenMode
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Colors
 Imports Microsoft.VisualBasic

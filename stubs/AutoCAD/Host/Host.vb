@@ -60,13 +60,13 @@ Public Module Host
 
     ''' <summary>Runs one command line: a command name or a menu macro (Chr(3)s, a leading "_" and the
     ''' trailing space dropped), then the strings the command sent to the command line.
-    ''' Returns False when the command is unknown.</summary>
+    ''' Returns True when the command is known and ended without an error.</summary>
     Public Function RunCommand(line As String) As Boolean
         Dim text = line.Replace(ChrW(3), "").Trim()
         Dim name = text.Split(" "c, ControlChars.Cr, ControlChars.Lf)(0)
         If name.StartsWith("_") Then name = name.Substring(1)
-        Dim known = commands.ContainsKey(name)
-        If known Then
+        Dim ok = commands.ContainsKey(name)
+        If ok Then
             Dim m = commands(name)
             Dim target As Object = Nothing
             If Not m.IsStatic AndAlso Not instances.TryGetValue(m.DeclaringType, target) Then
@@ -76,6 +76,7 @@ Public Module Host
             Try
                 m.Invoke(target, Nothing)
             Catch ex As TargetInvocationException
+                ok = False
                 Console.WriteLine("Error in command " & name.ToUpperInvariant() & ": " & ex.InnerException.Message)
             End Try
         ElseIf name <> "" Then
@@ -85,7 +86,7 @@ Public Module Host
         Do While Application.CommandQueue.Count > 0
             RunCommand(Application.CommandQueue.Dequeue())
         Loop
-        Return known
+        Return ok
     End Function
 
     ''' <summary>Ends the session: every loaded plug-in gets Terminate.</summary>
