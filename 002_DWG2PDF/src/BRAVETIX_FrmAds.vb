@@ -622,9 +622,10 @@ Public Class BRAVETIX_FrmAds
     End Sub
 
     Private Sub lbxDwgs_ItemCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.ItemCheckEventArgs) Handles lbxDwgs.ItemCheck
-        If DWG2PDF.PrintOptionsData.RightNum = 0 Then
+        If DWG2PDF.PrintOptionsData.RightNum = 0 And e.NewValue = CheckState.Checked Then
             e.NewValue = CheckState.Unchecked
             showbuyFrom()
+            lbxDwgs.BeginInvoke(New MethodInvoker(Sub() lbxDwgs.Items(e.Index).Checked = False)) ' Mono keeps the check despite NewValue
             Return
         End If
     End Sub

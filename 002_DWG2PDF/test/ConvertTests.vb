@@ -45,26 +45,31 @@ Public Class ConvertTests
         Return CType(f.Controls.Find(name, True).Single(), T)
     End Function
 
+    ' The plug-in's private InitForm(frm), as DWG2PDFCommand calls it.
+    Private Shared Sub Init(cmds As DWG2PDF_Commands, frm As Form)
+        Dim m = GetType(DWG2PDF_Commands).GetMethod("InitForm", BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {frm.GetType().MakeByRefType()}, Nothing)
+        Assert.True(CBool(m.Invoke(cmds, {frm})))
+    End Sub
+
     ' The dialog shown (Load reads dwg2pdf.sav), filled by InitForm, then by the user (fill), its convert button
     ' clicked; when it lets the conversion go, ExecuteConvert. Message boxes are answered with answer; Form2's count
     ' is kept in Count (Nothing when it is not shown). Returns whether the dialog let the conversion go.
     Private Function Convert(frm As Form, fill As Action(Of Form), Optional answer As DialogResult = DialogResult.OK) As Boolean
         Dim cmds As New DWG2PDF_Commands
-        Dim init = GetType(DWG2PDF_Commands).GetMethod("InitForm", BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {frm.GetType().MakeByRefType()}, Nothing)
         Count = Nothing
         Shown = New Dialogs(answer) With {.OnForm = Sub(f)
                                                          If TypeOf f Is Form2 Then Count = Ctl(Of Label)(f, "lblNum").Text
                                                          f.Close()
                                                      End Sub}
         Using Shown
-            Assert.True(CBool(init.Invoke(cmds, {frm})))
+            Init(cmds, frm)
             frm.Show()
             Ctl(Of TextBox)(frm, "txtAutoSaveDir").Text = SaveDir
             fill(frm)
             Ctl(Of Button)(frm, "Button2").PerformClick()
             Dim go = CBool(CType(frm, Object).CanGo)
             If go Then GetType(DWG2PDF_Commands).GetMethod("ExecuteConvert", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(cmds, {CType(frm, Object).IsReplaceShx})
-            frm.Dispose()
+            frm.Close()
             Return go
         End Using
     End Function
@@ -144,6 +149,8 @@ Public Class ConvertTests
 
     <Fact>
     Public Sub StandardScaledAndClosestRatioSheets()
+        ' 2970 x 4200 is A3 and 2100 x 2970 A4 (scaled), 841 x 594 A1; other frames take the closest long/short ratio in
+        ' DWG2PDF.ini (500 x 300: A1's 1.416; a square: A0's 1.414), or A4 when no line is within 1.414 (900 x 300).
         Dim d = Dwg("d.dwg", Frame(0, 0, 2970, 4200), Frame(5000, 0, 2100, 2970), Frame(0, 5000, 500, 300), Frame(1000, 5000, 500, 500), Frame(2000, 5000, 841, 594), Frame(3000, 5000, 900, 300))
         Assert.True(Convert(New BRAVETIX_FrmNoAds, Sub(f)
                                                        Add(f, d)
@@ -154,6 +161,7 @@ Public Class ConvertTests
 
     <Fact>
     Public Sub FolderWithSubfolderWithAndWithoutKeepDirectoryInTheFreeDialog()
+        ' A folder item (Tag True, as Button5 adds it); the free dialog's save folder ends in NewPDF as its Button1 gives it.
         Dim proj = Path.GetDirectoryName(Dwg("proj/plan.dwg", Frame(0, 0, 420, 297)))
         Dwg("proj/sub/plan.dwg", Frame(0, 0, 297, 210))
         For Each keep In {False, True}
@@ -169,6 +177,7 @@ Public Class ConvertTests
 
     <Fact>
     Public Sub FramesInPaperLayouts()
+        ' Item checked: each paper layout in tab order, model space left out.
         Dim d = Dwg("lay.dwg", "LAYOUT Sheet1 1", "LAYOUT Sheet2 2", Frame(0, 0, 420, 297), "SPACE Sheet1", Frame(0, 0, 210, 297), "SPACE Sheet2", Frame(0, 0, 594, 420))
         Assert.True(Convert(New BRAVETIX_FrmNoAds, Sub(f) Add(f, d, layouts:=True)))
         Assert.Equal({"lay(1).pdf A2L", "lay.pdf A4P"}, Pdfs())
@@ -176,6 +185,7 @@ Public Class ConvertTests
 
     <Fact>
     Public Sub AppointedSizePrefixAndRepeats()
+        ' The appointed size is every frame's size; repeated names take (1), (2).
         Dim d = Dwg("d.dwg", Frame(0, 0, 420, 297), Frame(500, 0, 100, 100), Frame(700, 0, 297, 210))
         Assert.True(Convert(New BRAVETIX_FrmNoAds, Sub(f)
                                                        Add(f, d)
@@ -187,6 +197,8 @@ Public Class ConvertTests
 
     <Fact>
     Public Sub NestedTouchingAndHiddenFrames()
+        ' Only outermost boxes of curves and block references are frames: the inner frame and the title block go, two frames
+        ' sharing an edge stay two; diagonal lines, text, leaders, off or frozen layers and invisible entities make none.
         Dim d = Dwg("d.dwg", "LAYER Off off", "LAYER Frozen frozen", Frame(0, 0, 420, 297), Frame(10, 10, 100, 100), Frame(420, 0, 297, 210), "INSERT TB 300 10 410 60", "LINE 0 0 1000 1000", "TEXT -100 -100 outside", "LEADER -90 -90 1000 1000",
                     Frame(-50, -50, 2000, 2000, "layer=Off"), Frame(-60, -60, 2100, 2100, "layer=Frozen"), Frame(-70, -70, 2200, 2200, "invisible"))
         Assert.True(Convert(New BRAVETIX_FrmNoAds, Sub(f) Add(f, d)))
@@ -223,6 +235,13 @@ Public Class ConvertTests
                                                         Ctl(Of ComboBox)(f, "cmbPlotConfigNames").SelectedIndex = -1
                                                     End Sub))
         Assert.Equal({"请选择虚拟打印机！"}, Shown.Texts)
+        ' A drawing over 50 MB: OK on the question stops so the user can change the list.
+        Dim big = Dwg("big.dwg", "#")
+        Using s = File.OpenWrite(big)
+            s.SetLength(50 * 1024 * 1024 + 1)
+        End Using
+        Assert.False(Convert(New BRAVETIX_FrmNoAds, Sub(f) Add(f, big)))
+        Assert.Equal({"单张图纸大小超过10M，为了不影响转换速度，建议优化图纸大小！"}, Shown.Texts)
         Assert.False(File.Exists(Sav))
     End Sub
 
@@ -237,7 +256,7 @@ Public Class ConvertTests
                                                    End Sub))
         Assert.Equal({"PDFCreator", Path.GetDirectoryName(PdfDir) & "\PDFCreator\", "4", "monochrome", "False", SaveDir, "False", "True", "True"}, File.ReadAllLines(Sav))
         Using f As New BRAVETIX_FrmNoAds
-            GetType(DWG2PDF_Commands).GetMethod("InitForm", BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {f.GetType().MakeByRefType()}, Nothing).Invoke(New DWG2PDF_Commands, {f})
+            Init(New DWG2PDF_Commands, f)
             f.Show()
             Assert.Equal("A3", Ctl(Of ComboBox)(f, "cmbAppointTuFu").Text)
             Assert.Equal("monochrome", Ctl(Of ComboBox)(f, "cmbPlotStyleSheet").Text)

@@ -39,6 +39,12 @@ Public Module Host
     ''' CommandClass attributes, else from every class.</summary>
     Public Function LoadPlugin(path As String) As Assembly
         Dim asm = Assembly.LoadFrom(IO.Path.GetFullPath(path))
+        ' Like the CAD host, the plug-in's own folder serves the assemblies it needs.
+        AddHandler AppDomain.CurrentDomain.AssemblyResolve,
+            Function(s, e)
+                Dim file = IO.Path.Combine(IO.Path.GetDirectoryName(asm.Location), New AssemblyName(e.Name).Name & ".dll")
+                Return If(IO.File.Exists(file), Assembly.LoadFrom(file), Nothing)
+            End Function
         Dim appType = asm.GetCustomAttributes(Of ExtensionApplicationAttribute)().Select(Function(a) a.Type).FirstOrDefault()
         If appType Is Nothing Then appType = asm.GetTypes().FirstOrDefault(Function(t) GetType(IExtensionApplication).IsAssignableFrom(t) AndAlso Not t.IsAbstract)
         If appType IsNot Nothing Then
