@@ -7,8 +7,11 @@ Public Class HostLoadTests
 
     <Fact>
     Public Sub LoadingTwiceAddsTheMenuAndTheToolbarOnce()
-        acad.Host.LoadPlugin(PlugIn)
-        acad.Host.LoadPlugin(PlugIn)
+        Using shown As New Dialogs()
+            acad.Host.LoadPlugin(PlugIn)
+            acad.Host.LoadPlugin(PlugIn)
+            Assert.Empty(shown.Texts)
+        End Using
 
         Dim app = Application.AcadApplication
         Dim group = app.MenuGroups.Item("acad")
@@ -24,6 +27,10 @@ Public Class HostLoadTests
         Dim button = Assert.Single(bar)
         Assert.Equal("DWG批转PDF工具", button.Name)
         Assert.Equal(item.Macro, button.Macro)
+        ' The icon lies in the parent of the plug-in's folder.
+        Dim icon = CStr(button.GetType().GetField("smallIcon", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(button))
+        Assert.Equal(Path.Combine(Path.GetDirectoryName(Path.GetDirectoryName(PlugIn)), "DWG2PDF.ico"), icon)
+        Assert.True(File.Exists(icon))
     End Sub
 
     <Fact>
