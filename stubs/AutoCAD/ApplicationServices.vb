@@ -1,6 +1,5 @@
 ' Plain stand-in for the CAD host's API: the application (system variables, dialogs), the open
 ' drawings and the command line that takes the strings a plug-in sends.
-Imports System.Windows.Forms
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 
