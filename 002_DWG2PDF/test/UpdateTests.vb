@@ -63,9 +63,13 @@ Public Class UpdateTests
             Dim host = Process.Start(New ProcessStartInfo("mono", "acad.exe DWG2PDF.dll") With {
                 .WorkingDirectory = PlugInDir, .UseShellExecute = False, .RedirectStandardInput = True, .RedirectStandardOutput = True})
             host.StandardInput.WriteLine("DWG2PDF")
-            ' The user clicks Yes in the host's message box.
-            Process.Start("sh", "-c ""xdotool mousemove --window $(timeout 20 xdotool search --sync --name '^Yes$' | head -1) 10 10 click 1""").WaitForExit(20000)
-            Dim ended = host.WaitForExit(20000)
+            ' The user clicks Yes in the host's message box, once it is there.
+            For i = 1 To 80
+                If host.HasExited Then Exit For
+                Process.Start("sh", "-c ""w=$(xdotool search --name '^Yes$' | head -1); [ -n ""$w"" ] && xdotool mousemove --window $w 10 10 click 1""").WaitForExit(5000)
+                Threading.Thread.Sleep(250)
+            Next
+            Dim ended = host.WaitForExit(5000)
             If Not ended Then host.Kill()
             Assert.True(ended)
             Assert.NotEqual(0, host.ExitCode)
