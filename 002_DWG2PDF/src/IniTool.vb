@@ -2,10 +2,10 @@ Imports System.Runtime.InteropServices
 Imports System.Text
 Public Class IniTool
     ' 写INI???据
-    Private Declare Function WritePrivateProfileStringA Lib "kernel32" (ByVal AppName As String, _
-     ByVal KeyName As String, ByVal keydefault As String, ByVal FilePath As String) As Long
+    Private Declare Function WritePrivateProfileStringA Lib "kernel32" (<MarshalAs(UnmanagedType.LPStr)> ByVal AppName As String, _
+     <MarshalAs(UnmanagedType.LPStr)> ByVal KeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal keydefault As String, <MarshalAs(UnmanagedType.LPStr)> ByVal FilePath As String) As Long
     ' ?取INI???据
-    Private Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As StringBuilder, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
+    Private Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpApplicationName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpDefault As String, ByVal lpReturnedString As StringBuilder, ByVal nSize As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As Integer
 
     ' 写INI???据
     Public Shared Sub WriteString(ByVal Section As String, ByVal Key As String, ByVal Value As String, ByVal path As String)

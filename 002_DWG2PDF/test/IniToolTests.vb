@@ -1,17 +1,18 @@
 Public Class IniToolTests
     Implements IDisposable
 
-    Private ReadOnly iniFile As String = Path.Combine(Path.GetTempPath(), "initool-" & Guid.NewGuid().ToString("N") & ".ini")
+    Private ReadOnly iniFolder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "initool-" & Guid.NewGuid().ToString("N"), "图纸")).FullName
+    Private ReadOnly iniFile As String = Path.Combine(iniFolder, "设置.ini")
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        File.Delete(iniFile)
+        Directory.Delete(Path.GetDirectoryName(iniFolder), True)
     End Sub
 
     <Fact>
     Public Sub WriteStringThenGetStringReadsTheValueBack()
-        IniTool.WriteString("Paths", "SaveDir", "/tmp/pdf out", iniFile)
+        IniTool.WriteString("Paths", "SaveDir", "/home/u/新建PDF", iniFile)
 
-        Assert.Equal("/tmp/pdf out", IniTool.GetString("Paths", "SaveDir", iniFile))
+        Assert.Equal("/home/u/新建PDF", IniTool.GetString("Paths", "SaveDir", iniFile))
     End Sub
 
     <Fact>
