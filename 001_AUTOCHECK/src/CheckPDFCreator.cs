@@ -16,6 +16,7 @@ namespace AUTOCHECK
 			if(root_1 != null)
 			{
 				string name = root_1.GetValue("Name").ToString();
+				root_1.Close();
 				
 				if(name == "PDFCreator")
 				{

@@ -468,14 +468,14 @@ Public Class BRAVETIX_FrmAds
     End Sub
     '点击后进入到应用评论页面
     Private Sub LinkLabel1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel1.Click
-        Dim strUrl As String = "http://www.vendor.example/does.aspx?mode=" & logname & "&key=" & pwd & "&returnurl="
-        Dim urlAll As String = strUrl + jm.Encrypt("Application/AppStore.aspx?pid=" & pid & "#comment", "<ENCKEY>")
+        Dim strUrl As String = "https://www.vendor.example/does.aspx?mode=" & Net.WebUtility.UrlEncode(logname) & "&key=" & Net.WebUtility.UrlEncode(pwd) & "&returnurl="
+        Dim urlAll As String = strUrl + Net.WebUtility.UrlEncode(jm.Encrypt("Application/AppStore.aspx?pid=" & pid & "#comment", "<ENCKEY>"))
         System.Diagnostics.Process.Start("xdg-open", urlAll)
     End Sub
     '点击后进入到意见反馈地址
     Private Sub LinkLabel2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel2.Click
-        Dim strUrl As String = "http://www.vendor.example/does.aspx?mode=" & logname & "&key=" & pwd & "&returnurl="
-        Dim urlAll As String = strUrl + jm.Encrypt("Mail/FanKui.aspx", "<ENCKEY>")
+        Dim strUrl As String = "https://www.vendor.example/does.aspx?mode=" & Net.WebUtility.UrlEncode(logname) & "&key=" & Net.WebUtility.UrlEncode(pwd) & "&returnurl="
+        Dim urlAll As String = strUrl + Net.WebUtility.UrlEncode(jm.Encrypt("Mail/FanKui.aspx", "<ENCKEY>"))
         System.Diagnostics.Process.Start("xdg-open", urlAll)
     End Sub
     '点击后进入到建议页面
@@ -484,8 +484,8 @@ Public Class BRAVETIX_FrmAds
     End Sub
     '点击后进入到邀请页面
     Private Sub LinkLabel4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel4.Click
-        Dim strUrl As String = "http://www.vendor.example/does.aspx?mode=" & logname & "&key=" & pwd & "&returnurl="
-        Dim urlAll As String = strUrl + jm.Encrypt("Mail/Invite.aspx?pid=" & pid, "<ENCKEY>")
+        Dim strUrl As String = "https://www.vendor.example/does.aspx?mode=" & Net.WebUtility.UrlEncode(logname) & "&key=" & Net.WebUtility.UrlEncode(pwd) & "&returnurl="
+        Dim urlAll As String = strUrl + Net.WebUtility.UrlEncode(jm.Encrypt("Mail/Invite.aspx?pid=" & pid, "<ENCKEY>"))
         System.Diagnostics.Process.Start("xdg-open", urlAll)
     End Sub
 
@@ -663,6 +663,12 @@ Public Class BRAVETIX_FrmAds
 
                 Else
                     Dim NewDwgFileName As String = tempPathRoot & "\" & Path.GetFileName(lit.Text)
+                    ' A drawing of the same name from another folder is copied as name(1), name(2)...
+                    Dim SameName As Integer = 0
+                    While File.Exists(NewDwgFileName)
+                        SameName += 1
+                        NewDwgFileName = tempPathRoot & "\" & Path.GetFileNameWithoutExtension(lit.Text) & "(" & SameName & ")" & Path.GetExtension(lit.Text)
+                    End While
                     My.Computer.FileSystem.CopyFile(lit.Text, NewDwgFileName, True)
 
                     Dim dwgPrdata As New DwgPrintdata
@@ -676,6 +682,8 @@ Public Class BRAVETIX_FrmAds
         Catch ex As Exception
             Dim strErr As String = ex.Message
             MsgBox("错误提示: " & strErr)
+            ' Nothing is converted when a copy fails.
+            prdata.Clear()
         End Try
 
         Return prdata

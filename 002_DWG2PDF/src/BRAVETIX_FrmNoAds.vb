@@ -450,12 +450,12 @@ Public Class BRAVETIX_FrmNoAds
     End Sub
 
     Private Sub LinkLabel1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel1.Click
-        Dim link As String = "http://www.vendor.example/does.aspx?mode=" + logname + "&key=" + pwd + "&returnurl=" + jm.Encrypt("Application/AppStore.aspx?pid=" + pid + "#comment", "ENCRYPTION_KEY")
+        Dim link As String = "https://www.vendor.example/does.aspx?mode=" + Net.WebUtility.UrlEncode(logname) + "&key=" + Net.WebUtility.UrlEncode(pwd) + "&returnurl=" + Net.WebUtility.UrlEncode(jm.Encrypt("Application/AppStore.aspx?pid=" + pid + "#comment", "ENCRYPTION_KEY"))
         System.Diagnostics.Process.Start("xdg-open", link)
     End Sub
 
     Private Sub LinkLabel2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel2.Click
-        Dim link As String = "http://www.vendor.example/does.aspx?mode=" + logname + "&key=" + pwd + "&returnurl=" + jm.Encrypt("Mail/FanKui.aspx", "ENCRYPTION_KEY")
+        Dim link As String = "https://www.vendor.example/does.aspx?mode=" + Net.WebUtility.UrlEncode(logname) + "&key=" + Net.WebUtility.UrlEncode(pwd) + "&returnurl=" + Net.WebUtility.UrlEncode(jm.Encrypt("Mail/FanKui.aspx", "ENCRYPTION_KEY"))
         System.Diagnostics.Process.Start("xdg-open", link)
     End Sub
 
@@ -464,7 +464,7 @@ Public Class BRAVETIX_FrmNoAds
     End Sub
 
     Private Sub LinkLabel4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LinkLabel4.Click
-        Dim link As String = "http://www.vendor.example/does.aspx?mode=" + logname + "&key=" + pwd + "&returnurl=" + jm.Encrypt("Mail/Invite.aspx?pid=" + pid, "ENCRYPTION_KEY")
+        Dim link As String = "https://www.vendor.example/does.aspx?mode=" + Net.WebUtility.UrlEncode(logname) + "&key=" + Net.WebUtility.UrlEncode(pwd) + "&returnurl=" + Net.WebUtility.UrlEncode(jm.Encrypt("Mail/Invite.aspx?pid=" + pid, "ENCRYPTION_KEY"))
         System.Diagnostics.Process.Start("xdg-open", link)
     End Sub
 
@@ -566,7 +566,7 @@ Public Class BRAVETIX_FrmNoAds
     ''' <summary>
     ''' Copies every listed drawing into %TEMP%\Dwg2PDF and returns the copies, so later steps never
     ''' touch the user's originals. That folder is deleted and recreated on each run. Any exception
-    ''' stops the copying, and the entries built up to that point are still returned.
+    ''' stops the copying, and an empty list is returned.
     ''' </summary>
     Private Function MoveFileAndDir(ByVal dwgLst As ListView) As List(Of DWG2PDF.DwgPrintdata)
         Dim dwgList1 As New List(Of DWG2PDF.DwgPrintdata)
@@ -593,9 +593,14 @@ Public Class BRAVETIX_FrmNoAds
                         dwgList1.Add(di)
                     Next
                 Else
-                    ' Single files are copied flat with overwrite on. Two listed files with the
-                    ' same name end up as one temp file, and both entries point to it.
+                    ' Single files are copied flat. A file of the same name from another folder
+                    ' is copied as name(1), name(2)...
                     Dim sf As String = parentDir + "\" + IO.Path.GetFileName(lvi.Text)
+                    Dim n As Integer = 0
+                    While IO.File.Exists(sf)
+                        n += 1
+                        sf = parentDir + "\" + IO.Path.GetFileNameWithoutExtension(lvi.Text) + "(" + n.ToString + ")" + IO.Path.GetExtension(lvi.Text)
+                    End While
                     My.Computer.FileSystem.CopyFile(lvi.Text, sf, True)
                     Dim di As New DWG2PDF.DwgPrintdata
                     di.dwgFile = sf
@@ -605,6 +610,8 @@ Public Class BRAVETIX_FrmNoAds
             Next
         Catch ex As Exception
             MsgBox("错误提示: " & ex.Message)
+            ' Nothing is converted when a copy fails.
+            dwgList1.Clear()
         End Try
         Return dwgList1
     End Function

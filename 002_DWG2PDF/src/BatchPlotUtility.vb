@@ -13,7 +13,7 @@ Partial Class BatchPlotUtility
         sheetSetMgr = Application.GetSystemVariable("SDI").ToString
         Application.SetSystemVariable("SDI", 1)
 
-        Dim cmdDia As Integer
+        Dim cmdDia As Object
         cmdDia = Application.GetSystemVariable("CMDDIA")
 
         'Temporarily close the CMD dialog
@@ -25,22 +25,24 @@ Partial Class BatchPlotUtility
         batchPlotProc.LogFilePath = outFilePath
         batchPlotProc.Commands = commandList
 
-        ' If ProcessPlot throws, the restore below is skipped and SDI and CMDDIA stay changed.
-        batchPlotProc.ProcessPlot()
+        ' SDI and CMDDIA are put back also when ProcessPlot throws.
+        Try
+            batchPlotProc.ProcessPlot()
+        Finally
 
+            'Setting it back
+            If (sheetSetMgr IsNot Nothing) Then
+                Application.SetSystemVariable("SDI", CShort(sheetSetMgr))
+            Else
+                Application.SetSystemVariable("SDI", 0)
+            End If
 
-        'Setting it back
-        If (sheetSetMgr IsNot Nothing) Then
-            Application.SetSystemVariable("SDI", CShort(sheetSetMgr))
-        Else
-            Application.SetSystemVariable("SDI", 0)
-        End If
-
-        ' Comparing with Nothing tests for 0, so a saved 0 comes back as 1.
-        If Not (cmdDia = Nothing) Then
-            Application.SetSystemVariable("CMDDIA", cmdDia)
-        Else
-            Application.SetSystemVariable("CMDDIA", 1)
-        End If
+            ' A saved 0 comes back as 0; only a missing value gives 1.
+            If cmdDia IsNot Nothing Then
+                Application.SetSystemVariable("CMDDIA", cmdDia)
+            Else
+                Application.SetSystemVariable("CMDDIA", 1)
+            End If
+        End Try
     End Sub
 End Class

@@ -167,39 +167,43 @@ Class MarkFun
         Dim db As Database = doc.Database
         Dim index As Integer
 
-        For index = 0 To objectIds.Count - 1
-            If ((TypeOf GetEntFromID(objectIds(index)) Is BlockReference) = True) Then
-                Dim realBlkObj As Object = GetEntFromID(objectIds(index))
-                Dim realBlk As BlockReference = realBlkObj
+        ' The block references and their attributes are opened in one transaction that stays open
+        ' while they are read.
+        Using tr As Transaction = db.TransactionManager.StartTransaction()
+            For index = 0 To objectIds.Count - 1
+                If ((TypeOf tr.GetObject(objectIds(index), OpenMode.ForRead) Is BlockReference) = True) Then
+                    Dim realBlkObj As Object = tr.GetObject(objectIds(index), OpenMode.ForRead)
+                    Dim realBlk As BlockReference = realBlkObj
 
-                ' Dynamic blocks match by their definition name, not by the anonymous name of
-                ' their reference.
-                Dim eName As String = Name(realBlk)
+                    ' Dynamic blocks match by their definition name, not by the anonymous name of
+                    ' their reference.
+                    Dim eName As String = Name(realBlk)
 
-                ' Contains is case-sensitive, so "remarks" does not match.
-                If eName.Contains("REMARKS") Then
+                    ' Contains is case-sensitive, so "remarks" does not match.
+                    If eName.Contains("REMARKS") Then
 
 
-                    Dim attId As ObjectId
-                    Dim attCol As AttributeCollection = realBlk.AttributeCollection
-                    For Each attId In attCol
+                        Dim attId As ObjectId
+                        Dim attCol As AttributeCollection = realBlk.AttributeCollection
+                        For Each attId In attCol
 
-                        Dim dbObj As DBObject = realBlk.Database.TransactionManager.GetObject(attId, OpenMode.ForWrite)
-                        Dim dbAttRef As AttributeReference = TryCast(dbObj, AttributeReference)
+                            Dim dbObj As DBObject = realBlk.Database.TransactionManager.GetObject(attId, OpenMode.ForWrite)
+                            Dim dbAttRef As AttributeReference = TryCast(dbObj, AttributeReference)
 
-                        If (dbAttRef IsNot Nothing) Then
-                            ' Check to see if this is the tag we are looking for
-                            If ("备注" = dbAttRef.Tag) Then
-                                Dim realString As List(Of String) = New List(Of String)
-                                Dim currentString As String = dbAttRef.TextString
-                                realString.Add(currentString)
+                            If (dbAttRef IsNot Nothing) Then
+                                ' Check to see if this is the tag we are looking for
+                                If ("备注" = dbAttRef.Tag) Then
+                                    Dim realString As List(Of String) = New List(Of String)
+                                    Dim currentString As String = dbAttRef.TextString
+                                    realString.Add(currentString)
+                                End If
                             End If
-                        End If
 
-                    Next
+                        Next
+                    End If
                 End If
-            End If
-        Next
+            Next
+        End Using
     End Sub
 
     ''' <summary>
@@ -254,7 +258,7 @@ Class MarkFun
         'CtypeDynamically is the equivalent of a CType in VB.net
         'Casts an object into the type that we feed into the function.
 
-        Return [object].GetType().InvokeMember("op_Implicit", _
+        Return type.InvokeMember("op_Implicit", _
             BindingFlags.ExactBinding Or _
             BindingFlags.Public Or _
             BindingFlags.Static Or _

@@ -61,7 +61,7 @@ Partial Public Class PdfTool
     End Sub
 
     Public Shared Sub InvokePublishBatch(ByVal acDoc As Document, ByVal acCurDb As Database, ByVal sFileToPlot As String, ByVal sLayoutBtrName As String, ByVal sFileName As String, ByVal sCanonicalMediaName As String, Optional ByVal doPJ As Boolean = True, Optional ByVal outFilePath As String = Nothing)
-        Dim TbVal As Integer
+        Dim TbVal As Object
         Dim PressParams As String
         Dim publishCmd As String
 
@@ -108,8 +108,8 @@ Partial Public Class PdfTool
             BatchPlotUtility.BatchPlot(PlotList, doPJ, outFilePath)
         End If
 
-        ' An Integer compared with Nothing tests for 0, so a saved 0 comes back as 1.
-        If Not (TbVal = Nothing) Then
+        ' A saved 0 comes back as 0; only a missing value gives 1.
+        If TbVal IsNot Nothing Then
             Application.SetSystemVariable("TILEMODE", TbVal)
         Else
             Application.SetSystemVariable("TILEMODE", 1)
@@ -124,7 +124,7 @@ Partial Public Class PdfTool
     ''' and swallows plotting errors.
     ''' </summary>
     Public Shared Sub InvokePublishPDF(ByVal acDoc As Document, ByVal acCurDb As Database, ByVal sFileToPlot As String, ByVal sLayoutBtrName As String, ByVal sFileName As String, ByVal sCanonicalMediaName As String, Optional ByVal doPJ As Boolean = True, Optional ByVal outFilePath As String = Nothing)
-        Dim TbVal As Integer
+        Dim TbVal As Object
         Dim PressParams As String
         Dim publishCmd As String
 
@@ -170,7 +170,7 @@ Partial Public Class PdfTool
         End Try
 
 
-        If Not (TbVal = Nothing) Then
+        If TbVal IsNot Nothing Then
             Application.SetSystemVariable("TILEMODE", TbVal)
         Else
             Application.SetSystemVariable("TILEMODE", 1)

@@ -116,6 +116,31 @@ Public Class ConvertTests
     End Sub
 
     <Fact>
+    Public Sub DrawingsOfOneNameFromTwoFoldersAreBothConverted()
+        Dim a = Dwg("a/plan.dwg", Frame(0, 0, 420, 297))
+        Dim b = Dwg("b/plan.dwg", Frame(0, 0, 297, 210))
+        For Each frm As Form In {New BRAVETIX_FrmNoAds, New BRAVETIX_FrmAds}
+            Assert.True(Convert(frm, Sub(f)
+                                         Add(f, a)
+                                         Add(f, b)
+                                         Ctl(Of TextBox)(f, "txtAutoSaveDir").Text = Path.Combine(SaveDir, frm.Name)
+                                     End Sub))
+            Assert.Equal({"plan(1).pdf A4L", "plan.pdf A3L"}, Pdfs(Path.Combine(SaveDir, frm.Name)))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AMoveThatKeepsFailingEndsWithItsError()
+        Directory.CreateDirectory(PdfDir)
+        File.WriteAllText(Path.Combine(PdfDir, "d.pdf"), "")
+        Dim options = GetType(DWG2PDF_Commands).Assembly.GetType("DWG2PDF.DWG2PDF.PrintOptionsData")
+        options.GetProperty("PrintOutPdf").SetValue(Nothing, PdfDir)
+        options.GetProperty("IsKeepDirectory").SetValue(Nothing, False)
+        Dim move = Task.Run(Sub() Call New DWG2PDF_Commands().MovePlotPdfFile("d.dwg", Path.Combine(Root, "missing"), "A3"))
+        Assert.IsType(Of DirectoryNotFoundException)(Assert.Throws(Of AggregateException)(Function() move.Wait(30000)).InnerException)
+    End Sub
+
+    <Fact>
     Public Sub SeveralDrawingsOneFailingWithFontsReplaced()
         Dim a = Dwg("a.dwg", "STYLE Chinese hztxt.shx", Frame(0, 0, 297, 210))
         Dim bad = Dwg("bad.dwg", "garbage")
@@ -198,11 +223,12 @@ Public Class ConvertTests
     <Fact>
     Public Sub NestedTouchingAndHiddenFrames()
         ' Only outermost boxes of curves and block references are frames: the inner frame and the title block go, two frames
-        ' sharing an edge stay two; diagonal lines, text, leaders, off or frozen layers and invisible entities make none.
+        ' sharing an edge stay two, a frame block inserted twice at one place is one; diagonal lines, text, leaders, off or
+        ' frozen layers and invisible entities make none.
         Dim d = Dwg("d.dwg", "LAYER Off off", "LAYER Frozen frozen", Frame(0, 0, 420, 297), Frame(10, 10, 100, 100), Frame(420, 0, 297, 210), "INSERT TB 300 10 410 60", "LINE 0 0 1000 1000", "TEXT -100 -100 outside", "LEADER -90 -90 1000 1000",
-                    Frame(-50, -50, 2000, 2000, "layer=Off"), Frame(-60, -60, 2100, 2100, "layer=Frozen"), Frame(-70, -70, 2200, 2200, "invisible"))
+                    Frame(-50, -50, 2000, 2000, "layer=Off"), Frame(-60, -60, 2100, 2100, "layer=Frozen"), Frame(-70, -70, 2200, 2200, "invisible"), "INSERT A2 3000 0 3594 420", "INSERT A2 3000 0 3594 420")
         Assert.True(Convert(New BRAVETIX_FrmNoAds, Sub(f) Add(f, d)))
-        Assert.Equal({"d(1).pdf A4L", "d.pdf A3L"}, Pdfs())
+        Assert.Equal({"d(1).pdf A4L", "d(2).pdf A2L", "d.pdf A3L"}, Pdfs())
     End Sub
 
     <Fact>

@@ -87,12 +87,14 @@ Public Class DialogTests
     <InlineData(GetType(BRAVETIX_FrmNoAds), "ENCRYPTION_KEY", "100000000&Site=example", "example")>
     Public Sub LinksOpenTheVendorPagesAndTheManualInTheParentFolder(formType As Type, key As String, qq As String, site As String)
         Dim jm As New AppRole.Jiami
-        Dim signIn = "http://www.vendor.example/does.aspx?mode=" & jm.Encrypt("", key) & "&key=" & jm.Encrypt("", key) & "&returnurl="
+        ' The sign-in travels over https, each encrypted value escaped for the query (base64 holds + / =).
+        Dim enc = Function(text As String) Uri.EscapeDataString(jm.Encrypt(text, key))
+        Dim signIn = "https://www.vendor.example/does.aspx?mode=" & enc("") & "&key=" & enc("") & "&returnurl="
         Using frm = Filled(formType), web As New Browser
-            Assert.Equal(signIn & jm.Encrypt("Application/AppStore.aspx?pid=#comment", key), web.Opens(frm, "LinkLabel1"))
-            Assert.Equal(signIn & jm.Encrypt("Mail/FanKui.aspx", key), web.Opens(frm, "LinkLabel2"))
+            Assert.Equal(signIn & enc("Application/AppStore.aspx?pid=#comment"), web.Opens(frm, "LinkLabel1"))
+            Assert.Equal(signIn & enc("Mail/FanKui.aspx"), web.Opens(frm, "LinkLabel2"))
             Assert.Equal("http://wpa.qq.com/msgrd?V=1&Uin=" & qq & "&Menu=yes", web.Opens(frm, "LinkLabel3"))
-            Assert.Equal(signIn & jm.Encrypt("Mail/Invite.aspx?pid=", key), web.Opens(frm, "LinkLabel4"))
+            Assert.Equal(signIn & enc("Mail/Invite.aspx?pid="), web.Opens(frm, "LinkLabel4"))
             Assert.Equal("http://weibo.com/" & site, web.Opens(frm, "PictureBox5"))
             Assert.Equal("http://t.qq.com/" & site, web.Opens(frm, "PictureBox6"))
             Dim manual = web.Opens(frm, "LinkLabel6")
@@ -185,6 +187,8 @@ Public Class DialogTests
         If header IsNot Nothing Then File.WriteAllText(dwg, header & vbLf & "LINE 0 0 1 1" & vbLf)
         Dim m = GetType(Form2).Assembly.GetType("DWG2PDF.DWG2PDF.PrintOptionsData").GetMethod("GetCadVer")
         Assert.Equal(version, m.Invoke(Nothing, {dwg}))
+        ' The drawing is let go: it opens for writing with no sharing.
+        If header IsNot Nothing Then File.Open(dwg, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
         File.Delete(dwg)
     End Sub
 

@@ -30,7 +30,9 @@ Public Class HelperTests
     End Sub
 
     Private Function Ent(i As Integer) As Entity
-        Return CType(doc.Database.TransactionManager.GetObject(ids(i), OpenMode.ForRead), Entity)
+        Using tr = doc.Database.TransactionManager.StartTransaction()
+            Return CType(tr.GetObject(ids(i), OpenMode.ForRead), Entity)
+        End Using
     End Function
 
     ' MarkFun is Friend in the plug-in.
@@ -79,15 +81,15 @@ Public Class HelperTests
     End Sub
 
     <Fact>
-    Public Sub PublishPutsASavedZeroOfCmddiaAndTilemodeBackAsOne()
+    Public Sub PublishPutsASavedZeroOfCmddiaAndTilemodeBack()
         OpenDrawing("LAYOUT First 1", "LAYOUT Second 2")
         Application.SetSystemVariable("CMDDIA", 0S)
         Application.SetSystemVariable("TILEMODE", 0S)
 
         Publish()
 
-        Assert.Equal(1, CInt(Application.GetSystemVariable("CMDDIA")))
-        Assert.Equal(1, CInt(Application.GetSystemVariable("TILEMODE")))
+        Assert.Equal(0, CInt(Application.GetSystemVariable("CMDDIA")))
+        Assert.Equal(0, CInt(Application.GetSystemVariable("TILEMODE")))
     End Sub
 
     <Fact>
@@ -96,8 +98,9 @@ Public Class HelperTests
 
         Mark("UpdateTableLayer", ids)
 
-        Dim lt = CType(doc.Database.TransactionManager.GetObject(doc.Database.LayerTableId, OpenMode.ForRead), LayerTable)
-        Assert.True(lt.Has("L-AM-TABLE"))
+        Using tr = doc.Database.TransactionManager.StartTransaction()
+            Assert.True(CType(tr.GetObject(doc.Database.LayerTableId, OpenMode.ForRead), LayerTable).Has("L-AM-TABLE"))
+        End Using
         Assert.Equal({"L-AM-TABLE", "Frame", "L-AM-TABLE", "0"}, ids.Select(Function(id, i) Ent(i).Layer))
     End Sub
 
@@ -147,7 +150,9 @@ Public Class HelperTests
         Assert.Equal("TITLE", Mark("Name", Ent(1)))
         ' It only reads 备注 into a list of its own; the attribute stays as it is.
         Mark("SetTBAttribute", ids)
-        Dim att = CType(doc.Database.TransactionManager.GetObject(remarks.AttributeCollection.Single(), OpenMode.ForRead), AttributeReference)
-        Assert.Equal({"备注", "first"}, {att.Tag, att.TextString})
+        Using tr = doc.Database.TransactionManager.StartTransaction()
+            Dim att = CType(tr.GetObject(remarks.AttributeCollection.Single(), OpenMode.ForRead), AttributeReference)
+            Assert.Equal({"备注", "first"}, {att.Tag, att.TextString})
+        End Using
     End Sub
 End Class

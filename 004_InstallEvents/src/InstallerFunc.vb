@@ -125,8 +125,9 @@ Public Class InstallerFunc
             For ver As Integer = 2006 To 2012
                 If Not cads.Contains(ver.ToString) Then
                     ' Per-version folders whose CAD version was not found are removed. The list
-                    ' was filled only for versions that had at least one subkey.
-                    DeletePath(Context.Parameters("targetdir").ToString + ver.ToString)
+                    ' was filled only for versions that had at least one subkey. The folder is
+                    ' joined as the loader's is, with one separator.
+                    DeletePath(Context.Parameters("targetdir").ToString.Trim.TrimEnd("\"c) + "\" + ver.ToString)
                 End If
             Next
 
@@ -305,7 +306,7 @@ Public Class InstallerFunc
                 i = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Adobe\Acrobat Distiller\" & keyname & "\AdobePDFOutputFolder", "", 0)
                 If i < 2 Then
                     maxnum = 1
-                    pdfkey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Adobe\Acrobat Distiller\" & keyname & "\AdobePDFOutputFolder", False)
+                    pdfkey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Adobe\Acrobat Distiller\" & keyname & "\AdobePDFOutputFolder")
                     strs = pdfkey.GetValueNames()
                     For Each str As String In strs
                         pdfatr = 0

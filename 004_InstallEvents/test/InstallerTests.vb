@@ -65,6 +65,17 @@ Public Class InstallerTests
         Assert.Contains("install.aspx?pid=1", Opened())
     End Sub
 
+    <Fact>
+    Public Sub InstallWithoutTrailingSeparatorDeletesTheYearFoldersInsideTargetdirOnly()
+        Directory.CreateDirectory(dir & "2006")
+        InstallerHost.Program.Main({"/targetdir=" & dir, GetType(InstallEvents.InstallerFunc).Assembly.Location})
+        Dim siblingKept = Directory.Exists(dir & "2006")
+        If siblingKept Then Directory.Delete(dir & "2006")
+        Assert.True(siblingKept)
+        Assert.Equal({"2010"}, Directory.GetDirectories(dir).Select(Function(d) Path.GetFileName(d)))
+        Assert.Equal(dir & "\2010\DWG2PDF2010.dll", Registry.GetValue(App, "LOADER", Nothing))
+    End Sub
+
     Private Function Opened() As String
         For i As Integer = 1 To 50
             If File.Exists(Path.Combine(dir, "opened")) Then Return File.ReadAllText(Path.Combine(dir, "opened"))

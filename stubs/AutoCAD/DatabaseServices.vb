@@ -58,6 +58,7 @@ Namespace Global.Autodesk.AutoCAD.DatabaseServices
     ''' <summary>Changes made through a transaction take effect at once; Commit and Dispose only end it.</summary>
     Public Class Transaction
         Implements IDisposable
+        Friend Manager As TransactionManager
         Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
             Dim o = id.Target
             If o Is Nothing Then Throw New Runtime.Exception("eNullObjectId")
@@ -66,19 +67,29 @@ Namespace Global.Autodesk.AutoCAD.DatabaseServices
         Public Sub AddNewlyCreatedDBObject(obj As DBObject, add As Boolean)
         End Sub
         Public Sub Commit()
+            Dispose()
         End Sub
         Public Sub Dispose() Implements IDisposable.Dispose
+            If Manager IsNot Nothing Then Manager.Active -= 1
+            Manager = Nothing
         End Sub
     End Class
 
+    ''' <summary>Counts the transactions started and not yet ended: as in the host, GetObject works only
+    ''' inside one, and none starts on a disposed database.</summary>
     Public Class TransactionManager
         Implements IDisposable
+        Friend Db As Database
+        Friend Active As Integer
         Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
         Public Function StartTransaction() As Transaction
-            Return New Transaction
+            If Db.Disposed Then Throw New Runtime.Exception("eWasErased: the database was disposed")
+            Active += 1
+            Return New Transaction With {.Manager = Me}
         End Function
         Public Function GetObject(id As ObjectId, mode As OpenMode) As DBObject
+            If Active = 0 Then Throw New Runtime.Exception("eNoActiveTransactions")
             Return New Transaction().GetObject(id, mode)
         End Function
     End Class
@@ -109,7 +120,8 @@ Namespace Global.Autodesk.AutoCAD.DatabaseServices
     ''' layouts, text styles and a table style.</summary>
     Public Class Database
         Implements IDisposable
-        Public ReadOnly Property TransactionManager As New TransactionManager
+        Public ReadOnly Property TransactionManager As New TransactionManager With {.Db = Me}
+        Friend Disposed As Boolean
         Friend ReadOnly Layers As New LayerTable
         Friend ReadOnly Blocks As New BlockTable
         Friend ReadOnly Layouts As New DBDictionary
@@ -144,8 +156,9 @@ Namespace Global.Autodesk.AutoCAD.DatabaseServices
                 Return Style.Id
             End Get
         End Property
-        ''' <summary>The drawing stays open in its document, so there is nothing to free here.</summary>
+        ''' <summary>Frees the drawing: no transaction starts on it afterwards.</summary>
         Public Sub Dispose() Implements IDisposable.Dispose
+            Disposed = True
         End Sub
 
         Friend Function Layer(name As String) As LayerTableRecord

@@ -339,8 +339,8 @@ Namespace DWG2PDF
                 For j As Int32 = 0 To topLevelExtentsFiltered.Count - 1
 
                     ' An envelope that lies inside any other envelope is dropped, so only the
-                    ' outermost frames are left to plot.
-                    If Not i = j AndAlso topLevelExtentsFiltered(j).Contains(topLevelExtentsFiltered(i)) Then
+                    ' outermost frames are left to plot. Of two equal envelopes the first stays.
+                    If Not i = j AndAlso topLevelExtentsFiltered(j).Contains(topLevelExtentsFiltered(i)) AndAlso (j < i OrElse Not topLevelExtentsFiltered(i).Contains(topLevelExtentsFiltered(j))) Then
                         contains = True
                         Exit For
                     End If
@@ -650,31 +650,31 @@ Namespace DWG2PDF
             If Not File.Exists(exePath) Then Return ""
 
             Dim approachTuFu As String = "A4"
-            Dim sr As New StreamReader(exePath)
-            ' The first line is accepted only if its ratio lies within this starting distance. If
-            ' no line qualifies, the result stays "A4".
-            Dim mb As Double = 1.4142857142857144
-            While Not sr.EndOfStream
-                s = sr.ReadLine.Trim
-                If s.Length < 2 Then Continue While
-                If s.Substring(0, 2) = "//" Then Continue While  '测试用图幅//A4,420,594 即 841,594
+            Using sr As New StreamReader(exePath)
+                ' The first line is accepted only if its ratio lies within this starting distance. If
+                ' no line qualifies, the result stays "A4".
+                Dim mb As Double = 1.4142857142857144
+                While Not sr.EndOfStream
+                    s = sr.ReadLine.Trim
+                    If s.Length < 2 Then Continue While
+                    If s.Substring(0, 2) = "//" Then Continue While  '测试用图幅//A4,420,594 即 841,594
 
-                Dim strs As String() = s.Split(New Char() {","c})
+                    Dim strs As String() = s.Split(New Char() {","c})
 
-                If strs.Length < 3 Then Continue While
+                    If strs.Length < 3 Then Continue While
 
-                ' Each line reads name,short,long, and its ratio is long/short. For example,
-                ' "A3,297,420" gives 1.414. A frame ratio of 1.5 is then 0.086 away, and the
-                ' closest line wins. A field that is not an integer throws, and GetTuFu then
-                ' returns "".
-                If Math.Abs(v - (Integer.Parse(strs(2)) / Integer.Parse(strs(1)))) < mb Then
-                    approachTuFu = strs(0)
-                    mb = Math.Abs(v - (Integer.Parse(strs(2)) / Integer.Parse(strs(1))))
-                End If
+                    ' Each line reads name,short,long, and its ratio is long/short. For example,
+                    ' "A3,297,420" gives 1.414. A frame ratio of 1.5 is then 0.086 away, and the
+                    ' closest line wins. A field that is not an integer throws, and GetTuFu then
+                    ' returns "".
+                    If Math.Abs(v - (Integer.Parse(strs(2)) / Integer.Parse(strs(1)))) < mb Then
+                        approachTuFu = strs(0)
+                        mb = Math.Abs(v - (Integer.Parse(strs(2)) / Integer.Parse(strs(1))))
+                    End If
 
 
-            End While
-            sr.Close()
+                End While
+            End Using
             Return approachTuFu
         End Function
 
@@ -764,15 +764,17 @@ Namespace DWG2PDF
 
                 If PrintOptionsData.DwgList.Count > 0 Then
                     For Each tempPd As DwgPrintdata In PrintOptionsData.DwgList
+                        Dim tempDoc As Document = Nothing
                         Try
                             MsgBox(1)
-                            Dim tempDoc As Document = Application.DocumentManager.Open(tempPd.dwgFile, True)
+                            tempDoc = Application.DocumentManager.Open(tempPd.dwgFile, True)
                             ReplaceNotExistsStyleFile(tempDoc.AcadDocument)
 
                             tempDoc.AcadDocument.Application.ZoomExtents()
                             PrintOneDwg(tempPd.PrintLayout)
                             tempDoc.CloseAndDiscard()
                         Catch
+                            If tempDoc IsNot Nothing Then tempDoc.CloseAndDiscard()
                         End Try
                     Next
                     MsgBox(PrintOptionsData.OutPdfCount)
@@ -834,16 +836,14 @@ Namespace DWG2PDF
                         ' An unsaved drawing has no FullName, so the name recorded in
                         ' ExecuteConvert is used instead.
                         If String.IsNullOrEmpty(pdfFileName.Trim) Then pdfFileName = PrintOptionsData.CurrentDwgFile
+                        ' Only plots that PlotToDevice reports as successful, and whose PDF
+                        ' MovePlotPdfFile moved, are counted.
                         MovePlotPdfFile(pdfFileName, PrintOptionsData.AutoSaveDir, tuFu)
-                        ' Only plots that PlotToDevice reports as successful are counted.
-                        PrintOptionsData.OutPdfCount += 1
                     End If
                 Next
 
 
             End Using
-            tm.Dispose()
-            db.Dispose()
 
         End Sub
 
@@ -1047,13 +1047,18 @@ Namespace DWG2PDF
                 counter += 1
             End While
             newName = newName & ".pdf"
-            ' Move is retried while the source still exists, and its exceptions are swallowed. An
-            ' empty FileName does not exist, so nothing is moved.
+            ' Move is retried while the source still exists, for five seconds at most (the printer
+            ' may still hold the file); then its error is passed on. An empty FileName does not
+            ' exist, so nothing is moved.
+            Dim tries As Integer = 0
             Do While System.IO.File.Exists(FileName)
                 Try
                     System.IO.File.Move(FileName, newName)
+                    PrintOptionsData.OutPdfCount += 1
                 Catch ex As Exception
-
+                    tries += 1
+                    If tries >= 50 Then Throw
+                    System.Threading.Thread.Sleep(100)
                 End Try
             Loop
 
@@ -1089,16 +1094,18 @@ Namespace DWG2PDF
                 ' notice. The old value is put back after the loop.
                 Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("PROXYNOTICE", 0)
                 ' With BACKGROUNDPLOT at 0, PlotToDevice plots in the foreground and returns only
-                ' when the plot is done.
+                ' when the plot is done. The old value is put back after the loop too.
+                Dim SetBACKGROUNDPLOT As Object = Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("BACKGROUNDPLOT")
                 Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("BACKGROUNDPLOT", 0)
 
                 If PrintOptionsData.DwgList.Count > 0 Then
                     For Each tempPd As DwgPrintdata In PrintOptionsData.DwgList
+                        Dim tempDoc As Document = Nothing
                         Try
-                            ' Drawings open read-only and are closed with CloseAndDiscard. Font
-                            ' replacement and layout plot settings are never saved to the source
-                            ' file.
-                            Dim tempDoc As Document = Application.DocumentManager.Open(tempPd.dwgFile, True)
+                            ' Drawings open read-only and are closed with CloseAndDiscard, also when
+                            ' they fail. Font replacement and layout plot settings are never saved
+                            ' to the source file.
+                            tempDoc = Application.DocumentManager.Open(tempPd.dwgFile, True)
                             PrintOptionsData.CurrentDwgFile = System.IO.Path.GetFileNameWithoutExtension(tempPd.dwgFile)
                             If isReplaceShx Then ReplaceNotExistsStyleFile(tempDoc.AcadDocument)
                             PrintOneDwg(tempPd.PrintLayout)
@@ -1107,10 +1114,12 @@ Namespace DWG2PDF
                             ' A failure in one drawing is reported, and the loop goes on with the
                             ' next drawing.
                             MsgBox(ex.Message, MsgBoxStyle.OkOnly)
+                            If tempDoc IsNot Nothing Then tempDoc.CloseAndDiscard()
                         End Try
                     Next
                 End If
                 Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("PROXYNOTICE", SetPROXYNOTICE)
+                Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("BACKGROUNDPLOT", SetBACKGROUNDPLOT)
                 Dim resultForm As New Form2(PrintOptionsData.OutPdfCount.ToString)
                 resultForm.ShowDialog()
 

@@ -365,11 +365,11 @@ Namespace DWG2PDF
             topLevelExtents.Clear()
             Dim i As Integer, j As Integer
             ' Keeps only envelopes not contained in another one, so a detail or title block inside
-            ' a frame does not become a sheet of its own.
+            ' a frame does not become a sheet of its own. Of two equal envelopes the first stays.
             For i = 0 To betterExtents.Count - 1
                 Dim filtered As Boolean = False
                 For j = 0 To betterExtents.Count - 1
-                    If (i <> j AndAlso betterExtents.Item(j).Contains(betterExtents.Item(i))) Then
+                    If (i <> j AndAlso betterExtents.Item(j).Contains(betterExtents.Item(i)) AndAlso (j < i OrElse Not betterExtents.Item(i).Contains(betterExtents.Item(j)))) Then
                         filtered = True
                         Exit For
                     End If
@@ -599,30 +599,30 @@ Namespace DWG2PDF
             strPath = strPath.Substring(0, strPath.LastIndexOf(Path.DirectorySeparatorChar)) & Path.DirectorySeparatorChar & "DWG2PDF.ini" '取到上一层目录
             If Not File.Exists(strPath) Then Return ""
             Dim LastZhi As String = "A4"
-            Dim sr As StreamReader = New StreamReader(strPath)
-            Dim ex As Double
-            ex = 297 / 210
-            ' Lines starting with "//" are skipped. Each other line is name,field2,field3. The
-            ' entry whose field3/field2 ratio is closest to v wins, but only if it is nearer than
-            ' 297/210 ≈ 1.414; otherwise "A4" stays. Example: v = 1.5 against "A3,297,420" (ratio
-            ' 1.414) differs by 0.086. A field that is not an integer makes Integer.Parse throw.
-            While Not sr.EndOfStream
-                textLine = sr.ReadLine.Trim
-                If textLine.Length >= 2 Then
-                    If textLine.Substring(0, 2) = "//" Then Continue While
-                    Dim DaXiao() As String = textLine.Split(","c)
-                    If DaXiao.Length >= 3 Then
-                        '使用最小查找
-                        If Math.Abs(v - Integer.Parse(DaXiao(2)) / Integer.Parse(DaXiao(1))) < ex Then
-                            LastZhi = DaXiao(0)
-                            ex = Math.Abs(v - Integer.Parse(DaXiao(2)) / Integer.Parse(DaXiao(1)))
+            Using sr As StreamReader = New StreamReader(strPath)
+                Dim ex As Double
+                ex = 297 / 210
+                ' Lines starting with "//" are skipped. Each other line is name,field2,field3. The
+                ' entry whose field3/field2 ratio is closest to v wins, but only if it is nearer than
+                ' 297/210 ≈ 1.414; otherwise "A4" stays. Example: v = 1.5 against "A3,297,420" (ratio
+                ' 1.414) differs by 0.086. A field that is not an integer makes Integer.Parse throw.
+                While Not sr.EndOfStream
+                    textLine = sr.ReadLine.Trim
+                    If textLine.Length >= 2 Then
+                        If textLine.Substring(0, 2) = "//" Then Continue While
+                        Dim DaXiao() As String = textLine.Split(","c)
+                        If DaXiao.Length >= 3 Then
+                            '使用最小查找
+                            If Math.Abs(v - Integer.Parse(DaXiao(2)) / Integer.Parse(DaXiao(1))) < ex Then
+                                LastZhi = DaXiao(0)
+                                ex = Math.Abs(v - Integer.Parse(DaXiao(2)) / Integer.Parse(DaXiao(1)))
 
+                            End If
                         End If
-                    End If
 
-                End If
-            End While
-            sr.Close()
+                    End If
+                End While
+            End Using
             Return LastZhi
         End Function
 
@@ -705,9 +705,10 @@ Namespace DWG2PDF
                 MsgBox(PrintOptionsData.DwgList.Count)
                 If PrintOptionsData.DwgList.Count > 0 Then
                     For Each Dwgp As DwgPrintdata In PrintOptionsData.DwgList
+                        Dim DwgDoc As Document = Nothing
                         Try
                             MsgBox(1)
-                            Dim DwgDoc As Document = Application.DocumentManager.Open(Dwgp.dwgFile, True)
+                            DwgDoc = Application.DocumentManager.Open(Dwgp.dwgFile, True)
                             ReplaceNotExistsStyleFile(CType(DwgDoc.AcadDocument, AcadDocument))
                             DwgDoc.AcadDocument.Application.ZoomExtents()
                             '执行打印
@@ -715,7 +716,7 @@ Namespace DWG2PDF
                             DwgDoc.CloseAndDiscard()
 
                         Catch ex As System.Exception
-
+                            If DwgDoc IsNot Nothing Then DwgDoc.CloseAndDiscard()
                         End Try
                     Next
                     MsgBox(PrintOptionsData.OutPdfCount)
@@ -777,15 +778,13 @@ Namespace DWG2PDF
                         If String.IsNullOrEmpty(dwgFullName.Trim) Then
                             dwgFullName = PrintOptionsData.CurrentDwgFile
                         End If
+                        ' MovePlotPdfFile counts the PDF it moves.
                         MovePlotPdfFile(dwgFullName, PrintOptionsData.AutoSaveDir, onetufu)
-                        PrintOptionsData.OutPdfCount += 1
                     End If
                 Next
 
 
             End Using
-            trans.Dispose()
-            db.Dispose()
         End Sub
         '获取图纸界线到模型
         Public Function GetLimits() As IEnvelope
@@ -948,8 +947,8 @@ Namespace DWG2PDF
             While File.Exists(dwgname2 & ".pdf")
                 If dwgname2.Length > 3 Then
 
-                    If dwgname2.Substring(dwgname2.Length - 3, 3) = "(" & (NumKeep - 1).ToString & ")" Then
-                        dwgname2 = dwgname2.Replace("(" & (NumKeep - 1).ToString & ")", "(" & NumKeep.ToString & ")")
+                    If dwgname2.EndsWith("(" & (NumKeep - 1).ToString & ")") Then
+                        dwgname2 = dwgname2.Substring(0, dwgname2.LastIndexOf("(")) & "(" & NumKeep.ToString & ")"
                     Else
                         dwgname2 &= "(" & NumKeep.ToString & ")"
                     End If
@@ -961,13 +960,17 @@ Namespace DWG2PDF
             '修改文件重命名
 
             dwgname2 &= ".pdf"
-            ' The move is repeated until the source PDF is gone. A failing move is retried, not
-            ' reported.
+            ' The move is repeated until the source PDF is gone. A failing move is retried for five
+            ' seconds at most (the printer may still hold the file), then its error is passed on.
+            Dim Tries As Integer = 0
             While File.Exists(PdfFilename)
                 Try
                     File.Move(PdfFilename, dwgname2)
+                    PrintOptionsData.OutPdfCount += 1
                 Catch ex As System.Exception
-
+                    Tries += 1
+                    If Tries >= 50 Then Throw
+                    Threading.Thread.Sleep(100)
                 End Try
             End While
 
@@ -997,15 +1000,17 @@ Namespace DWG2PDF
                 Application.SetSystemVariable("PROXYNOTICE", 0)
                 ' BACKGROUNDPLOT 0 makes each plot run in the foreground, so PlotToDevice has
                 ' finished before its PDF is looked for and moved.
+                Dim TempBackgroundPlot As Object = Application.GetSystemVariable("BACKGROUNDPLOT")
                 Application.SetSystemVariable("BACKGROUNDPLOT", 0)
                 '执行打印函数
                 If PrintOptionsData.DwgList.Count > 0 Then
                     For Each Dwgdata As DwgPrintdata In PrintOptionsData.DwgList
+                        Dim DwgDoc As Document = Nothing
                         Try
-                            ' Drawings open read-only and are closed with CloseAndDiscard, so font
-                            ' substitutions and plot settings made here never reach the source
-                            ' file.
-                            Dim DwgDoc As Document = Application.DocumentManager.Open(Dwgdata.dwgFile, True)
+                            ' Drawings open read-only and are closed with CloseAndDiscard, also when
+                            ' they fail, so font substitutions and plot settings made here never
+                            ' reach the source file.
+                            DwgDoc = Application.DocumentManager.Open(Dwgdata.dwgFile, True)
                             PrintOptionsData.CurrentDwgFile = Path.GetFileNameWithoutExtension(Dwgdata.dwgFile)
                             If isReplaceShx Then
                                 ReplaceNotExistsStyleFile(CType(DwgDoc.AcadDocument, AcadDocument))
@@ -1017,6 +1022,7 @@ Namespace DWG2PDF
                             ' A failing drawing shows its message, and the batch goes on with the
                             ' next one.
                             MsgBox(ex.Message)
+                            If DwgDoc IsNot Nothing Then DwgDoc.CloseAndDiscard()
                         End Try
 
                     Next
@@ -1025,6 +1031,7 @@ Namespace DWG2PDF
 
 
                 Application.SetSystemVariable("PROXYNOTICE", TempProxyNotice)
+                Application.SetSystemVariable("BACKGROUNDPLOT", TempBackgroundPlot)
 
                 ' Shows how many PDFs were moved during this run.
                 Dim form As New Form2(PrintOptionsData.OutPdfCount.ToString())

@@ -130,10 +130,11 @@ Namespace DWG2PDF
             Dim bytes(6) As Byte
             Dim str As String = ""
             Try
-                Dim fs As New FileStream(filepath, FileMode.Open, FileAccess.Read)
                 ' Only the first six bytes are read. A shorter file leaves the remaining array
                 ' entries zero, and those zero characters make the parse below fail.
-                fs.Read(bytes, 0, 6)
+                Using fs As New FileStream(filepath, FileMode.Open, FileAccess.Read)
+                    fs.Read(bytes, 0, 6)
+                End Using
                 ' Offsets 2 to 5 become a four-character string, so a header beginning "AB1234"
                 ' yields 1234.
                 str = Convert.ToChar(bytes(2)).ToString() & Convert.ToChar(bytes(3)).ToString() & Convert.ToChar(bytes(4)).ToString() & Convert.ToChar(bytes(5)).ToString()
