@@ -67,7 +67,7 @@ Public Class BRAVETIX_FrmAds
         End Try
     End Sub
 
-    Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelFiles.Click
+    Private Sub btnDelFiles_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDelFiles.Click
         Try
 
             If lbxDwgs.SelectedItems.Count >= 0 Then
@@ -396,18 +396,18 @@ Public Class BRAVETIX_FrmAds
         End Try
     End Sub
 
-    Private Sub CheckBox3_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAddTuFu.CheckedChanged
+    Private Sub chkAddTuFu_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAddTuFu.CheckedChanged
         RadioButton1.Enabled = chkAddTuFu.Checked
         rdoAddTuFuLast.Enabled = chkAddTuFu.Checked
     End Sub
 
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub BRAVETIX_FrmAds_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         labTitle.Text = APP_NAME & "V" & APP_VER.Substring(0, 5)
         ReadConfig()
     End Sub
 
-    Private Sub Form1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove, labTitle.MouseMove
+    Private Sub BRAVETIX_FrmAds_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove, labTitle.MouseMove
         If e.Button <> Windows.Forms.MouseButtons.Left Then
         Else
             Dim xy = Control.MousePosition
@@ -416,7 +416,7 @@ Public Class BRAVETIX_FrmAds
     End Sub
 
     ' Where the drag began: the cursor's distance from the window's corner, kept by MouseMove.
-    Private Sub Form1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub BRAVETIX_FrmAds_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         offset = New Point(Control.MousePosition.X - Me.Left, Control.MousePosition.Y - Me.Top)
     End Sub
 
@@ -594,8 +594,8 @@ Public Class BRAVETIX_FrmAds
         urlSina = "http://weibo.com/vendor"
         urlQQ = "http://t.qq.com/vendor"
 
-        AddHandler Me.MouseDown, AddressOf Form1_MouseDown
-        AddHandler labTitle.MouseDown, AddressOf Form1_MouseDown
+        AddHandler Me.MouseDown, AddressOf BRAVETIX_FrmAds_MouseDown
+        AddHandler labTitle.MouseDown, AddressOf BRAVETIX_FrmAds_MouseDown
     End Sub
 
     Public num As Integer = 0

@@ -43,8 +43,8 @@ Public Class BRAVETIX_FrmNoAds
         InitializeComponent()
         ' Mouse down is wired for both the form and the title label, matching the two sources in
         ' the MouseMove handler.
-        AddHandler Me.MouseDown, AddressOf Form1_MouseDown
-        AddHandler labTitle.MouseDown, AddressOf Form1_MouseDown
+        AddHandler Me.MouseDown, AddressOf BRAVETIX_FrmNoAds_MouseDown
+        AddHandler labTitle.MouseDown, AddressOf BRAVETIX_FrmNoAds_MouseDown
     End Sub
 
     Private Sub Button4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button4.Click
@@ -335,7 +335,7 @@ Public Class BRAVETIX_FrmNoAds
                 Boolean.TryParse(lineValue, catchValue)
                 chkAddTuFu.Checked = catchValue
                 ' The radio buttons are enabled to follow the check box, the same rule
-                ' CheckBox3_CheckedChanged applies.
+                ' chkAddTuFu_CheckedChanged applies.
                 RadioButton1.Enabled = catchValue
                 rdoAddTuFuLast.Enabled = catchValue
             End If
@@ -382,13 +382,13 @@ Public Class BRAVETIX_FrmNoAds
         End Try
     End Sub
 #Region "Sub"
-    Private Sub CheckBox3_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAddTuFu.CheckedChanged
+    Private Sub chkAddTuFu_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAddTuFu.CheckedChanged
         RadioButton1.Enabled = chkAddTuFu.Checked
         rdoAddTuFuLast.Enabled = chkAddTuFu.Checked
     End Sub
 
 #Region "窗体加载和移动"
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub BRAVETIX_FrmNoAds_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Substring(0, 5) takes "3.3.5" from APP_VER, so APP_VER must be at least five characters
         ' long.
         labTitle.Text = APP_NAME & "V" & APP_VER.Substring(0, 5)
@@ -399,14 +399,14 @@ Public Class BRAVETIX_FrmNoAds
     ''' The form has no border, so dragging by the form or title label is what moves it. offset must
     ''' hold the cursor's distance from the form's top-left corner, or the form jumps.
     ''' </summary>
-    Private Sub Form1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove, labTitle.MouseMove
+    Private Sub BRAVETIX_FrmNoAds_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove, labTitle.MouseMove
         If MouseButtons.Left <> e.Button Then Exit Sub
         Dim p As Point = MousePosition
         Me.Location = New Point(p.X - offset.X, p.Y - offset.Y)
     End Sub
 
     ' Where the drag began: the cursor's distance from the window's corner, kept by MouseMove.
-    Private Sub Form1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub BRAVETIX_FrmNoAds_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         offset = New Point(MousePosition.X - Me.Left, MousePosition.Y - Me.Top)
     End Sub
 
@@ -545,7 +545,7 @@ Public Class BRAVETIX_FrmNoAds
         AppRole.RoleConfig.Pname = "DWG2PDF"
     End Sub
 
-    Private Sub BRAVETIX_FrmAds_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub BRAVETIX_FrmNoAds_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         RemoveHandler AppRole.UC_Set.UpdateEvent, AddressOf CheckForUpdateFrm '如果窗体隐藏时 需要加这个语句
     End Sub
 #End Region

@@ -6,7 +6,7 @@ Public Class showBuy
         Me.Close()
     End Sub
 
-    Private Sub Label1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles labCancel.Click
+    Private Sub labCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles labCancel.Click
         Me.Close()
     End Sub
 

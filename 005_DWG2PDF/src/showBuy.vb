@@ -9,7 +9,7 @@ Public Class showBuy
         Me.Close()
     End Sub
 
-    Private Sub Label1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles labCancel.Click
+    Private Sub labCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles labCancel.Click
 
         Me.Close()
 
