@@ -12,11 +12,11 @@ namespace AUTOCHECK
 		{
 			bool exists = false;
 			RegistryKey root = Registry.LocalMachine;
-			RegistryKey root_1 = root.OpenSubKey("SYSTEM\\\\CurrentControlSet\\\\Control\\Print\\\\Printers\\\\PDFCreator\\\\");
-			if(root_1 != null)
+			RegistryKey printerKey = root.OpenSubKey("SYSTEM\\\\CurrentControlSet\\\\Control\\Print\\\\Printers\\\\PDFCreator\\\\");
+			if(printerKey != null)
 			{
-				string name = root_1.GetValue("Name").ToString();
-				root_1.Close();
+				string name = printerKey.GetValue("Name").ToString();
+				printerKey.Close();
 				
 				if(name == "PDFCreator")
 				{

@@ -172,12 +172,12 @@ Public Class BRAVETIX_FrmAds
                     End If
 
                     If Flag = 2 Then
-                        Dim NewFlags As Long = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Adobe\Acrobat Distiller\" & strSubKey & "\AdobePDFOutputFolder", "", 0)
+                        Dim FolderNumber As Long = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Adobe\Acrobat Distiller\" & strSubKey & "\AdobePDFOutputFolder", "", 0)
 
-                        If NewFlags < 2 Then
+                        If FolderNumber < 2 Then
                             strPdfDir = ""
                         Else
-                            strPdfDir = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Adobe\Acrobat Distiller\" & strSubKey & "\AdobePDFOutputFolder", NewFlags.ToString, "")
+                            strPdfDir = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Adobe\Acrobat Distiller\" & strSubKey & "\AdobePDFOutputFolder", FolderNumber.ToString, "")
                         End If
 
                     End If

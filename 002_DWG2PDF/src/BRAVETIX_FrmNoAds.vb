@@ -149,29 +149,29 @@ Public Class BRAVETIX_FrmNoAds
                 If Flag = 1 Then k = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\FinePrint Software", False)
                 If Flag = 2 Then k = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Adobe\Acrobat Distiller", False)
 
-                Dim getPDF As String()
-                getPDF = k.GetSubKeyNames
+                Dim Subkeys As String()
+                Subkeys = k.GetSubKeyNames
                 k.Close()
                 Dim x As String
                 ' Each version subkey overwrites the result, so the last one in registry order
                 ' decides it.
-                For Each x In getPDF
+                For Each x In Subkeys
                     Dim AcrobatV As String = x
 
-                    Dim Y As Integer = 0
+                    Dim Installed As Integer = 0
                     If Flag = 1 Then
-                        Y = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\FinePrint Software\" & AcrobatV, "Installed", 0)
-                        If Y = 1 Then GetPdfDirectory = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\FinePrint Software\" & AcrobatV, "AutoSaveDir", "").ToString
+                        Installed = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\FinePrint Software\" & AcrobatV, "Installed", 0)
+                        If Installed = 1 Then GetPdfDirectory = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\FinePrint Software\" & AcrobatV, "AutoSaveDir", "").ToString
                     End If
                     If Flag = 2 Then
                         ' The default value under AdobePDFOutputFolder names another value. Below
                         ' 2 the result is cleared. From 2 up, the value named by that number, for
                         ' example "2", holds the folder.
-                        Dim Installed As Long = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Adobe\Acrobat Distiller\" & AcrobatV & "\AdobePDFOutputFolder", "", 0)
-                        If Installed < 2 Then
+                        Dim FolderNumber As Long = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Adobe\Acrobat Distiller\" & AcrobatV & "\AdobePDFOutputFolder", "", 0)
+                        If FolderNumber < 2 Then
                             GetPdfDirectory = ""
                         Else
-                            GetPdfDirectory = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Adobe\Acrobat Distiller\" & AcrobatV & "\AdobePDFOutputFolder", Installed.ToString, "")
+                            GetPdfDirectory = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Adobe\Acrobat Distiller\" & AcrobatV & "\AdobePDFOutputFolder", FolderNumber.ToString, "")
                         End If
                     End If
                 Next
@@ -189,14 +189,14 @@ Public Class BRAVETIX_FrmNoAds
         End Try
     End Function
     Private Function CheckInput() As Boolean
-        Dim coutn As Integer = 0
+        Dim BigDwgNum As Integer = 0
         For Each dd As DWG2PDF.DwgPrintdata In DWG2PDF.PrintOptionsData.DwgList
             ' The limit is 1024 * 1024 * 50 = 52,428,800 bytes per file, computed as Long. One
             ' oversized file is enough to trigger the prompt.
-            If FileLen(dd.dwgFile) > 1024& * 1024& * 50 Then coutn += 1
+            If FileLen(dd.dwgFile) > 1024& * 1024& * 50 Then BigDwgNum += 1
         Next
 
-        If coutn > 0 Then
+        If BigDwgNum > 0 Then
             ' Choosing OK stops the run so the user can change the list. Cancel carries on with
             ' the conversion.
             If MsgBox("单张图纸大小超过10M，为了不影响转换速度，建议优化图纸大小！", MsgBoxStyle.OkCancel, "警告") = MsgBoxResult.Ok Then
@@ -516,9 +516,9 @@ Public Class BRAVETIX_FrmNoAds
         Dim cPath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
         Dim xmlFileName As String = "BRAVETIXVersion.xml"
         Dim updateFileName As String = "\BRAVETIXAutoUpdate.exe"
-        Dim LableName As String = "更新"
-        Dim LabelText As String = "当前程序已经有新版本，更新前请将当前窗口中的文件进行保存。点击确定进行更新？"
-        AUTOCHECK.CheckVersion.CheckVersionForAppRoleUpdate(cPath, xmlFileName, updateFileName, LableName, LabelText)
+        Dim TitleText As String = "更新"
+        Dim ContentText As String = "当前程序已经有新版本，更新前请将当前窗口中的文件进行保存。点击确定进行更新？"
+        AUTOCHECK.CheckVersion.CheckVersionForAppRoleUpdate(cPath, xmlFileName, updateFileName, TitleText, ContentText)
     End Sub
 
 

@@ -7,10 +7,10 @@ Partial Class BatchPlotUtility
     ''' Saves SDI and CMDDIA, forces SDI to 1 and CMDDIA to 0 while plotting, then restores both.
     ''' </summary>
     Public Shared Sub BatchPlot(ByVal commandList As Collections.Specialized.StringCollection, Optional ByVal doPJ As Boolean = True, Optional ByVal outFilePath As String = Nothing)
-        Dim sheetSetMgr As String
+        Dim savedSdi As String
         ' Retrieve if this needs to be restored
         'Temporarily close the sheetset
-        sheetSetMgr = Application.GetSystemVariable("SDI").ToString
+        savedSdi = Application.GetSystemVariable("SDI").ToString
         Application.SetSystemVariable("SDI", 1)
 
         Dim cmdDia As Object
@@ -31,8 +31,8 @@ Partial Class BatchPlotUtility
         Finally
 
             'Setting it back
-            If (sheetSetMgr IsNot Nothing) Then
-                Application.SetSystemVariable("SDI", CShort(sheetSetMgr))
+            If (savedSdi IsNot Nothing) Then
+                Application.SetSystemVariable("SDI", CShort(savedSdi))
             Else
                 Application.SetSystemVariable("SDI", 0)
             End If

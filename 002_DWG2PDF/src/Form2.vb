@@ -1,10 +1,10 @@
 Public Class Form2
     Public InfoStr As String
-    Sub New(ByVal messsage As String)
+    Sub New(ByVal message As String)
         ' 此调用是设计器所必需的。
         InitializeComponent()
         ' 在 InitializeComponent() 调用之后添加任何初始化。
-        InfoStr = messsage
+        InfoStr = message
         AddHandler Me.MouseDown, AddressOf Form2_MouseDown
     End Sub
     Private Sub Form2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

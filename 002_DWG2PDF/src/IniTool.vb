@@ -3,7 +3,7 @@ Imports System.Text
 Public Class IniTool
     ' 写INI???据
     Private Declare Function WritePrivateProfileStringA Lib "kernel32" (<MarshalAs(UnmanagedType.LPStr)> ByVal AppName As String, _
-     <MarshalAs(UnmanagedType.LPStr)> ByVal KeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal keydefault As String, <MarshalAs(UnmanagedType.LPStr)> ByVal FilePath As String) As Long
+     <MarshalAs(UnmanagedType.LPStr)> ByVal KeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal Value As String, <MarshalAs(UnmanagedType.LPStr)> ByVal FilePath As String) As Long
     ' ?取INI???据
     Private Declare Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpApplicationName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpDefault As String, ByVal lpReturnedString As StringBuilder, ByVal nSize As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As Integer
 

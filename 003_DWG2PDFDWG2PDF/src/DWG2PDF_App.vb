@@ -57,20 +57,20 @@ Public Class DWG2PDF_App
                     Exit For
                 End If
             Next
-            Dim tbrButton As Acx.AcadToolbar
+            Dim tbrToolbar As Acx.AcadToolbar
             If Not found Then
-                tbrButton = mnus.Toolbars.Add("PYC工具")
+                tbrToolbar = mnus.Toolbars.Add("PYC工具")
                 ' The toolbar is docked only when it is created, so an existing toolbar keeps its
                 ' place.
-                tbrButton.Dock(Autodesk.AutoCAD.Interop.Common.AcToolbarDockStatus.acToolbarDockTop)
+                tbrToolbar.Dock(Autodesk.AutoCAD.Interop.Common.AcToolbarDockStatus.acToolbarDockTop)
             Else
-                tbrButton = mnus.Toolbars.Item(i)
+                tbrToolbar = mnus.Toolbars.Item(i)
             End If
-            tbrButton.Visible = True
+            tbrToolbar.Visible = True
 
             found = False
             Dim tbrItem As Acx.AcadToolbarItem
-            For Each tbrItem In tbrButton
+            For Each tbrItem In tbrToolbar
                 If tbrItem.Name = "DWG批转PDF工具" Then
                     found = True
                     Exit For
@@ -78,7 +78,7 @@ Public Class DWG2PDF_App
             Next
 
             If Not found Then
-                tbrItem = tbrButton.AddToolbarButton(1, "DWG批转PDF工具", "DWG批转PDF工具", strM)
+                tbrItem = tbrToolbar.AddToolbarButton(1, "DWG批转PDF工具", "DWG批转PDF工具", strM)
                 Dim strPath As String
                 strPath = System.Reflection.Assembly.GetExecutingAssembly.Location()
                 strPath = System.IO.Path.GetDirectoryName(strPath)

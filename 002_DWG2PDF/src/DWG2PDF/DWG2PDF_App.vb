@@ -28,31 +28,31 @@ Public Class DWG2PDF_App
             mnuGrps = theApp.MenuGroups.Item("acad")
             '在菜单中添加额外的一个pop菜单
             Dim intA As Integer
-            Dim blnAddMenu As Boolean = False
+            Dim blnMenuFound As Boolean = False
             Dim mnuPopThis As AcadPopupMenu
             For intA = 0 To mnuGrps.Menus.Count - 1
                 If mnuGrps.Menus.Item(intA).Name = MAXMENU Then
-                    blnAddMenu = True
+                    blnMenuFound = True
                     mnuPopThis = mnuGrps.Menus.Item(intA)
                     Exit For
                 End If
             Next
-            If Not blnAddMenu Then
+            If Not blnMenuFound Then
                 mnuPopThis = mnuGrps.Menus.Add(MAXMENU)
             End If
             '增加菜单项
-            blnAddMenu = False
+            blnMenuFound = False
             Dim mnuThisMenuItem As AcadPopupMenuItem
             For Each mnuThisMenuItem In mnuPopThis
                 If mnuThisMenuItem.Label = MINMENU Then
-                    blnAddMenu = True
+                    blnMenuFound = True
                     Exit For
                 End If
             Next
             ' Each Chr(3) cancels a running command before the command runs. The trailing space
             ' acts as Enter.
             Dim strCommand As String = Chr(3) & Chr(3) & MININCOMMAND
-            If Not blnAddMenu Then
+            If Not blnMenuFound Then
                 mnuThisMenuItem = mnuPopThis.AddMenuItem(1, MINMENU, strCommand)
             End If
             If mnuPopThis.OnMenuBar = False Then
@@ -61,15 +61,15 @@ Public Class DWG2PDF_App
             End If
             '创建工具栏
             Dim tlbTest As AcadToolbar
-            Dim blnAddTlb As Boolean = False
+            Dim blnTlbFound As Boolean = False
             For intA = 0 To mnuGrps.Toolbars.Count - 1
                 If mnuGrps.Toolbars.Item(intA).Name = MINTOOLBAR Then
-                    blnAddTlb = True
+                    blnTlbFound = True
                     tlbTest = mnuGrps.Toolbars.Item(intA)
                     Exit For
                 End If
             Next
-            If blnAddTlb = False Then
+            If blnTlbFound = False Then
                 tlbTest = mnuGrps.Toolbars.Add(MINTOOLBAR)
                 ' The toolbar is only docked when it is first created, so a position chosen later
                 ' is kept.
@@ -78,15 +78,15 @@ Public Class DWG2PDF_App
             ' Make it visible
             tlbTest.Visible = True
             ' Loop over each toolbar item
-            blnAddTlb = False
+            blnTlbFound = False
             Dim tlbBtnData As AcadToolbarItem
             For Each tlbBtnData In tlbTest
                 If tlbBtnData.Name = MININBUTTON Then
-                    blnAddTlb = True
+                    blnTlbFound = True
                     Exit For
                 End If
             Next
-            If blnAddTlb = False Then
+            If blnTlbFound = False Then
                 tlbBtnData = tlbTest.AddToolbarButton(1, MININBUTTON, MININBUTTONMSG, strCommand)
                 Dim strFilePath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
                 strFilePath = Path.GetDirectoryName(strFilePath)

@@ -139,14 +139,14 @@ Namespace DWG2PDF
                     End If
                 Next
 
-                Dim paperSize As String() = oplot.GetPlotStyleTableNames()
+                Dim plotStyleNames As String() = oplot.GetPlotStyleTableNames()
                 frm.cmbPlotStyleSheet.Items.Clear()
-                For i As Integer = 0 To paperSize.Length - 1
+                For i As Integer = 0 To plotStyleNames.Length - 1
                     ' The last four characters (.ctb or .stb) are cut off. The same base name in
                     ' both kinds is listed only once.
-                    Dim paperName As String = paperSize(i).Substring(0, paperSize(i).Length - 4)
-                    If Not frm.cmbPlotStyleSheet.Items.Contains(paperName) Then
-                        frm.cmbPlotStyleSheet.Items.Add(paperName)
+                    Dim plotStyleName As String = plotStyleNames(i).Substring(0, plotStyleNames(i).Length - 4)
+                    If Not frm.cmbPlotStyleSheet.Items.Contains(plotStyleName) Then
+                        frm.cmbPlotStyleSheet.Items.Add(plotStyleName)
                     End If
                 Next
 
@@ -184,12 +184,12 @@ Namespace DWG2PDF
                     End If
                 Next
 
-                Dim paperSize As String() = oplot.GetPlotStyleTableNames()
+                Dim plotStyleNames As String() = oplot.GetPlotStyleTableNames()
                 frm.cmbPlotStyleSheet.Items.Clear()
-                For i As Integer = 0 To paperSize.Length - 1
-                    Dim paperName As String = paperSize(i).Substring(0, paperSize(i).Length - 4)
-                    If Not frm.cmbPlotStyleSheet.Items.Contains(paperName) Then
-                        frm.cmbPlotStyleSheet.Items.Add(paperName)
+                For i As Integer = 0 To plotStyleNames.Length - 1
+                    Dim plotStyleName As String = plotStyleNames(i).Substring(0, plotStyleNames(i).Length - 4)
+                    If Not frm.cmbPlotStyleSheet.Items.Contains(plotStyleName) Then
+                        frm.cmbPlotStyleSheet.Items.Add(plotStyleName)
                     End If
                 Next
 
@@ -653,7 +653,7 @@ Namespace DWG2PDF
             Using sr As New StreamReader(exePath)
                 ' The first line is accepted only if its ratio lies within this starting distance. If
                 ' no line qualifies, the result stays "A4".
-                Dim mb As Double = 1.4142857142857144
+                Dim minDiff As Double = 1.4142857142857144
                 While Not sr.EndOfStream
                     s = sr.ReadLine.Trim
                     If s.Length < 2 Then Continue While
@@ -667,9 +667,9 @@ Namespace DWG2PDF
                     ' "A3,297,420" gives 1.414. A frame ratio of 1.5 is then 0.086 away, and the
                     ' closest line wins. A field that is not an integer throws, and GetTuFu then
                     ' returns "".
-                    If Math.Abs(v - (Integer.Parse(strs(2)) / Integer.Parse(strs(1)))) < mb Then
+                    If Math.Abs(v - (Integer.Parse(strs(2)) / Integer.Parse(strs(1)))) < minDiff Then
                         approachTuFu = strs(0)
-                        mb = Math.Abs(v - (Integer.Parse(strs(2)) / Integer.Parse(strs(1))))
+                        minDiff = Math.Abs(v - (Integer.Parse(strs(2)) / Integer.Parse(strs(1))))
                     End If
 
 
@@ -850,19 +850,19 @@ Namespace DWG2PDF
         Public Function GetLimits() As GeoAPI.Geometries.IEnvelope
 
             Dim acadApp As Interop.AcadApplication
-            Dim LimMin As Object
-            Dim LimMax As Object
+            Dim ExtMin As Object
+            Dim ExtMax As Object
             Dim ThisDrawing As Interop.AcadDocument
 
             acadApp = Autodesk.AutoCAD.ApplicationServices.Application.AcadApplication
             ThisDrawing = acadApp.ActiveDocument
 
             'Get the extents for the drawing
-            LimMin = ThisDrawing.GetVariable("extmin")
-            LimMax = ThisDrawing.GetVariable("extmax")
-            ' Despite the names, these are the EXTMIN and EXTMAX drawing extents. The Envelope
+            ExtMin = ThisDrawing.GetVariable("extmin")
+            ExtMax = ThisDrawing.GetVariable("extmax")
+            ' EXTMIN and EXTMAX are the drawing extents. The Envelope
             ' arguments follow the order x1, x2, y1, y2.
-            Return New GisSharpBlog.NetTopologySuite.Geometries.Envelope(CType(LimMin(0), Double), CType(LimMax(0), Double), CType(LimMin(1), Double), CType(LimMax(1), Double))
+            Return New GisSharpBlog.NetTopologySuite.Geometries.Envelope(CType(ExtMin(0), Double), CType(ExtMax(0), Double), CType(ExtMin(1), Double), CType(ExtMax(1), Double))
 
         End Function
 
@@ -1089,13 +1089,13 @@ Namespace DWG2PDF
                     End If
                 End If
 
-                Dim SetPROXYNOTICE As Object = Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("PROXYNOTICE")
+                Dim SavedPROXYNOTICE As Object = Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("PROXYNOTICE")
                 ' PROXYNOTICE is turned off so that opening drawings with proxy objects shows no
                 ' notice. The old value is put back after the loop.
                 Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("PROXYNOTICE", 0)
                 ' With BACKGROUNDPLOT at 0, PlotToDevice plots in the foreground and returns only
                 ' when the plot is done. The old value is put back after the loop too.
-                Dim SetBACKGROUNDPLOT As Object = Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("BACKGROUNDPLOT")
+                Dim SavedBACKGROUNDPLOT As Object = Autodesk.AutoCAD.ApplicationServices.Application.GetSystemVariable("BACKGROUNDPLOT")
                 Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("BACKGROUNDPLOT", 0)
 
                 If PrintOptionsData.DwgList.Count > 0 Then
@@ -1118,8 +1118,8 @@ Namespace DWG2PDF
                         End Try
                     Next
                 End If
-                Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("PROXYNOTICE", SetPROXYNOTICE)
-                Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("BACKGROUNDPLOT", SetBACKGROUNDPLOT)
+                Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("PROXYNOTICE", SavedPROXYNOTICE)
+                Autodesk.AutoCAD.ApplicationServices.Application.SetSystemVariable("BACKGROUNDPLOT", SavedBACKGROUNDPLOT)
                 Dim resultForm As New Form2(PrintOptionsData.OutPdfCount.ToString)
                 resultForm.ShowDialog()
 

@@ -11,9 +11,9 @@ Public Class CheckVersionFunc
     End Function
 
     Public Shared Sub CheckVersionForUpdate(ByVal strPath As String, ByVal strXmlFileName As String, ByVal strStartUpdateFile As String, ByVal strMsgTitle As String, ByVal strMsgContext As String)
-        Dim CheckVersionFunc As New AppCheck()
-        Dim Num As Integer = CheckVersionFunc.CheckVersionForAppRole(strPath, strXmlFileName)
-        If (Num > 0) Then
+        Dim AppCheckObj As New AppCheck()
+        Dim VersionResult As Integer = AppCheckObj.CheckVersionForAppRole(strPath, strXmlFileName)
+        If (VersionResult > 0) Then
             Dim result As MsgBoxResult
             result = MsgBox(strMsgContext, MsgBoxStyle.YesNo, strMsgTitle)
             If (result = MsgBoxResult.Yes) Then

@@ -89,17 +89,17 @@ Public Class DWG2PDF_App
 
             End If
             NewToolBar.Visible = True
-            Dim MyToolbar As AcadToolbarItem
+            Dim MyToolbarItem As AcadToolbarItem
             EntryExists = False
-            For Each MyToolbar In NewToolBar
-                If MyToolbar.Name = "DWG批转PDF工具" Then
+            For Each MyToolbarItem In NewToolBar
+                If MyToolbarItem.Name = "DWG批转PDF工具" Then
                     EntryExists = True
                     Exit For
                 End If
             Next
 
             If EntryExists = False Then
-                MyToolbar = NewToolBar.AddToolbarButton(1, "DWG批转PDF工具", "DWG批转PDF工具", MyCName)
+                MyToolbarItem = NewToolBar.AddToolbarButton(1, "DWG批转PDF工具", "DWG批转PDF工具", MyCName)
                 Dim PicPath As String = System.Reflection.Assembly.GetExecutingAssembly.Location
                 PicPath = System.IO.Path.GetDirectoryName(PicPath)
                 ' The icon is read from the parent of the assembly's folder, e.g.
@@ -108,7 +108,7 @@ Public Class DWG2PDF_App
                     PicPath = PicPath.Substring(0, PicPath.Length - 1)
                 End If
                 PicPath = PicPath.Substring(0, PicPath.LastIndexOf(System.IO.Path.DirectorySeparatorChar)) + System.IO.Path.DirectorySeparatorChar
-                MyToolbar.SetBitmaps(PicPath + "DWG2PDF.ico", PicPath + "DWG2PDF.ico")
+                MyToolbarItem.SetBitmaps(PicPath + "DWG2PDF.ico", PicPath + "DWG2PDF.ico")
             End If
 
         Catch ex As Exception

@@ -600,8 +600,8 @@ Namespace DWG2PDF
             If Not File.Exists(strPath) Then Return ""
             Dim LastZhi As String = "A4"
             Using sr As StreamReader = New StreamReader(strPath)
-                Dim ex As Double
-                ex = 297 / 210
+                Dim minDiff As Double
+                minDiff = 297 / 210
                 ' Lines starting with "//" are skipped. Each other line is name,field2,field3. The
                 ' entry whose field3/field2 ratio is closest to v wins, but only if it is nearer than
                 ' 297/210 ≈ 1.414; otherwise "A4" stays. Example: v = 1.5 against "A3,297,420" (ratio
@@ -613,9 +613,9 @@ Namespace DWG2PDF
                         Dim DaXiao() As String = textLine.Split(","c)
                         If DaXiao.Length >= 3 Then
                             '使用最小查找
-                            If Math.Abs(v - Integer.Parse(DaXiao(2)) / Integer.Parse(DaXiao(1))) < ex Then
+                            If Math.Abs(v - Integer.Parse(DaXiao(2)) / Integer.Parse(DaXiao(1))) < minDiff Then
                                 LastZhi = DaXiao(0)
-                                ex = Math.Abs(v - Integer.Parse(DaXiao(2)) / Integer.Parse(DaXiao(1)))
+                                minDiff = Math.Abs(v - Integer.Parse(DaXiao(2)) / Integer.Parse(DaXiao(1)))
 
                             End If
                         End If
@@ -790,12 +790,12 @@ Namespace DWG2PDF
         Public Function GetLimits() As IEnvelope
             Dim acad As AcadApplication = Application.AcadApplication
             Dim thisDrawing As AcadDocument = acad.ActiveDocument
-            Dim TopP As Object = thisDrawing.GetVariable("extmin")
-            Dim RightBottomP As Object = thisDrawing.GetVariable("extmax")
+            Dim ExtMin As Object = thisDrawing.GetVariable("extmin")
+            Dim ExtMax As Object = thisDrawing.GetVariable("extmax")
 
             ' The NTS Envelope constructor takes x1, x2, y1, y2. EXTMIN and EXTMAX give the
             ' corners of the drawing extents.
-            Return New Envelope(TopP(0), RightBottomP(0), TopP(1), RightBottomP(1))
+            Return New Envelope(ExtMin(0), ExtMax(0), ExtMin(1), ExtMax(1))
         End Function
 
         Public Sub PrintOneDwg(ByVal PrintLayout As Boolean)
