@@ -40,8 +40,8 @@ Public Class showBuy
     End Sub
 
     Private Sub showBuy_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
-        ' ChrW(27) is Escape. Labels cannot take focus, so key presses reach the form itself.
-        If e.KeyChar = ChrW(27) Then
+        ' Labels cannot take focus, so key presses reach the form itself.
+        If e.KeyChar = ChrW(Keys.Escape) Then
             Me.Close()
         End If
     End Sub

@@ -890,8 +890,8 @@ Namespace DWG2PDF
                     End If
                 Next
             Else
-                ' 1 selects model space before plotting.
-                ThisDrawing.ActiveSpace = 1
+                ' Model space is made active before plotting.
+                ThisDrawing.ActiveSpace = Interop.Common.AcActiveSpace.acModelSpace
                 PrintOneLayout()
 
             End If
@@ -935,22 +935,22 @@ Namespace DWG2PDF
                     .ActiveLayout.RefreshPlotDeviceInfo()
 
                     'Set PaperUnits to mm
-                    .ActiveLayout.PaperUnits = 1
+                    .ActiveLayout.PaperUnits = Interop.Common.AcPlotPaperUnits.acMillimeters
 
                     'Set window boundary
                     .ActiveLayout.SetWindowToPlot(lowerL, upperR)
 
                     ' 设置打印范围为窗口
-                    .ActiveLayout.PlotType = 4
+                    .ActiveLayout.PlotType = Interop.Common.AcPlotType.acWindow
 
                     ' 设置横向打印
                     If rect.Width >= rect.Height Then
-                        ' 1 rotates the plot 90 degrees for wide frames, and 0 leaves tall frames
+                        ' Wide frames are rotated 90 degrees, and tall frames are left
                         ' unrotated.
-                        .ActiveLayout.PlotRotation = 1
+                        .ActiveLayout.PlotRotation = Interop.Common.AcPlotRotation.ac90degrees
                     Else
 
-                        .ActiveLayout.PlotRotation = 0
+                        .ActiveLayout.PlotRotation = Interop.Common.AcPlotRotation.ac0degrees
                     End If
 
                     ' 设置按样式打印
@@ -959,7 +959,7 @@ Namespace DWG2PDF
 
                     ' 设置符合纸张尺寸
                     .ActiveLayout.UseStandardScale = True
-                    .ActiveLayout.StandardScale = 0 'acScaleToFit
+                    .ActiveLayout.StandardScale = Interop.Common.AcPlotScale.acScaleToFit
 
                     ' Center the plot
                     .ActiveLayout.CenterPlot = True
