@@ -15,10 +15,10 @@ Public Class IniTool
     End Sub
     ' ??取INI???据
     Public Shared Function GetString(ByVal Section As String, ByVal Key As String, ByVal path As String) As String
-        Dim StrTemp As New System.Text.StringBuilder(1024), lens As Integer
+        Dim StrTemp As New System.Text.StringBuilder(1024)
         ' A missing key, section or file yields an empty string. The buffer holds 1024 characters,
         ' so longer values come back cut short.
-        lens = GetPrivateProfileString(Section, Key, "", StrTemp, 1024, path)
+        GetPrivateProfileString(Section, Key, "", StrTemp, 1024, path)
         Return StrTemp.ToString
     End Function
 End Class

@@ -145,14 +145,12 @@ Class MarkFun
                 Next
 
                 ' Reference width, e.g. widths 120, 80 and 95 all become 120.
-                Dim realTbObj As Object = tr.GetObject(EntObjIDs(0), OpenMode.ForWrite)
-                Dim realTb As Table = realTbObj
+                Dim realTb As Table = tr.GetObject(EntObjIDs(0), OpenMode.ForWrite)
                 Dim width As Double = realTb.Width
                 Dim j As Integer
                 ' Starts at 1 because index 0 is the reference table.
                 For j = 1 To EntObjIDs.Count - 1
-                    Dim currTbObj As Object = tr.GetObject(EntObjIDs(j), OpenMode.ForWrite)
-                    Dim currTb As Table = currTbObj
+                    Dim currTb As Table = tr.GetObject(EntObjIDs(j), OpenMode.ForWrite)
                     currTb.Width = width
                 Next
                 tr.Commit()
@@ -172,8 +170,7 @@ Class MarkFun
         Using tr As Transaction = db.TransactionManager.StartTransaction()
             For index = 0 To objectIds.Count - 1
                 If ((TypeOf tr.GetObject(objectIds(index), OpenMode.ForRead) Is BlockReference) = True) Then
-                    Dim realBlkObj As Object = tr.GetObject(objectIds(index), OpenMode.ForRead)
-                    Dim realBlk As BlockReference = realBlkObj
+                    Dim realBlk As BlockReference = tr.GetObject(objectIds(index), OpenMode.ForRead)
 
                     ' Dynamic blocks match by their definition name, not by the anonymous name of
                     ' their reference.
@@ -217,8 +214,7 @@ Class MarkFun
         If (entID <> Nothing) Then
             Dim trans As Transaction = AppHelper.GetCurrentDatabase.TransactionManager.StartTransaction
 
-            Dim entTemp As Entity = CType(trans.GetObject(entID, OpenMode.ForWrite), Entity)
-            result = entTemp
+            result = CType(trans.GetObject(entID, OpenMode.ForWrite), Entity)
             trans.Dispose()
         End If
         Return result

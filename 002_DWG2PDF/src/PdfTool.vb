@@ -23,7 +23,6 @@ Partial Public Class PdfTool
     ''' becomes "a.dwg.pdf".
     ''' </summary>
     Public Shared Function executePublish(ByVal _archivePath As String, ByVal _dwgName As String, ByVal _outFilePath As String) As Boolean
-        Dim flag As Boolean = True
         Dim acDoc As Autodesk.AutoCAD.ApplicationServices.Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim acCurDb As Autodesk.AutoCAD.DatabaseServices.Database = acDoc.Database
         Dim InParam As String = _archivePath + _dwgName
@@ -40,7 +39,7 @@ Partial Public Class PdfTool
         '把dwg图幅生成pdf
         DoBatchPDFPublish(Acap.DocumentManager.MdiActiveDocument, acCurDb, InParam, layoutBtrName, False, OutParam)
 
-        Return flag
+        Return True
     End Function
 
 
