@@ -1,4 +1,4 @@
-' Jobs 3 (the convert button) and 4 (the conversion): the dialog filled by InitForm as DWG2PDFCommand does,
+' The convert button and the conversion: the dialog filled by InitForm as DWG2PDFCommand does,
 ' filled by the user, its convert button clicked, then ExecuteConvert, on drawings in the host stand-in's format.
 Imports System.Reflection
 Imports System.Text.RegularExpressions

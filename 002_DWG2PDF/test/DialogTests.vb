@@ -1,4 +1,4 @@
-' Jobs 3, 5, 10, 11 and the end of job 4: the dialogs' own features, the buy prompt, Form2, GetCadVer and tt33,
+' The dialogs' own features, the buy prompt, Form2, GetCadVer and tt33,
 ' each reached as DWG2PDFCommand reaches it after the licence check. Links go to our own xdg-open (Ui.Browser).
 Imports System.Reflection
 Imports DWG2PDF

@@ -1,4 +1,4 @@
-' Jobs 7 and 8: PdfTool.executePublish and MarkFun, each on a drawing opened in the CAD host stand-in.
+' PdfTool.executePublish and MarkFun, each on a drawing opened in the CAD host stand-in.
 Imports System.Reflection
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.DatabaseServices

@@ -1,4 +1,4 @@
-' Jobs 1 and 2: the plug-in loaded into the CAD host stand-in the host's way, and its command typed there.
+' The plug-in loaded into the CAD host stand-in the host's way, and its command typed there.
 Imports Autodesk.AutoCAD.ApplicationServices
 
 Public Class HostLoadTests

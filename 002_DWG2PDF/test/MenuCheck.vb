@@ -1,7 +1,7 @@
 Imports Autodesk.AutoCAD.ApplicationServices
 Imports Autodesk.AutoCAD.Interop.Common
 
-' Test helper for job 1, shared by the tests of parts 002, 003 and 005: loads a plug-in twice the host's
+' Test helper shared by the tests of parts 002, 003 and 005: loads a plug-in twice the host's
 ' way and checks that its menu item and its toolbar button stand there once. Returns the menu item's macro.
 Public Module MenuCheck
     Public Function LoadTwice(ByVal plugIn As String) As String

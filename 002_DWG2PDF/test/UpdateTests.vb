@@ -1,4 +1,4 @@
-' Job 6: the update check, from the first DWG2PDF run and from the dialogs' settings control (AppRole.UC_Set).
+' The update check, from the first DWG2PDF run and from the dialogs' settings control (AppRole.UC_Set).
 Imports System.Net
 Imports DWG2PDF
 Imports DWG2PDF.DWG2PDF

@@ -1,4 +1,4 @@
-' Job 1 for the menu part (003): loaded into the CAD host stand-in twice, it adds its menu and toolbar once.
+' The menu part (003), loaded into the CAD host stand-in twice, adds its menu and toolbar once.
 Public Class MenuTests
     <Fact>
     Public Sub LoadingTwiceAddsTheMenuAndTheToolbarOnce()

@@ -1,4 +1,4 @@
-' Jobs 1 and 2 for part 005: its own copies loaded into the CAD host stand-in the host's way.
+' Part 005's own copies loaded into the CAD host stand-in the host's way.
 Public Class HostLoadTests
     Private Shared ReadOnly PlugIn As String = GetType(Global.DWG2PDF.DWG2PDF.DWG2PDF_Commands).Assembly.Location
 
